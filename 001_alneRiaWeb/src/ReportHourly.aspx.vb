@@ -1,0 +1,137 @@
+Imports System.IO
+
+Public Class ReportHourly
+    Inherits System.Web.UI.Page
+
+    Private Const CON_EXCEL_NAME As String = "集計結果報告書(時間計)"
+
+    Private logger As Logger = Nothing
+    Private logProcessForm As String = ""
+
+    Private Sub ReportHourly_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
+
+        Page.Header.Title = MyProperty.システムＭ.選挙コード名称 + "【開票画面】"
+
+        If MyProperty.MyLogger Is Nothing Then MyProperty.MyLogger = My.Application.Logger
+        logger = MyProperty.MyLogger
+        logger.SetCode(MyProperty.SysCode.ToString())
+        logger.SetForm("Web.Aggregate.ReportHourly", Title)
+
+        Dim mUserID As String
+
+        ' A non-String session value makes DirectCast throw; it is treated the same as no sign-in.
+        Try
+            mUserID = DirectCast(Session("_認証ID"), String)
+        Catch ex As Exception
+            mUserID = String.Empty
+        End Try
+
+        If String.IsNullOrEmpty(mUserID) Then
+            logger.Log("処理", "【" + Title + "】画面" + "　認証NG", "", "")
+            ' Redirect ends the response, so Page_Load and the buttons never run without a
+            ' sign-in.
+            Response.Redirect("Login.aspx")
+        Else
+            MyProperty.mUserID = mUserID
+        End If
+
+    End Sub
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+        logProcessForm = "【" + Title + "】画面"
+
+        If IsPostBack = False Then
+            logger.Log("操作", logProcessForm + "　表示", "", "")
+        End If
+
+        Dim mFolderPath As String
+        mFolderPath = MyProperty.システムＭ.集計済フォルダパス + MyProperty.システムＭ.選挙コード
+        Dim fileCount As Integer
+        ' Any .txt file under the election folder, searched through subfolders, marks an earlier
+        ' count and adds a confirmation before counting again. GetFiles throws if the folder is
+        ' missing.
+        fileCount = Directory.GetFiles(mFolderPath, "*.txt", System.IO.SearchOption.AllDirectories).Length
+        If fileCount > 0 Then
+            BtnDownload.Attributes.Add("onclick", "return confirm('一度集計していますが再集計しますか？');")
+        End If
+
+    End Sub
+
+    Protected Sub BtnDownload_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnDownload.Click
+
+        logger.Log("操作", logProcessForm + "　[ダウンロード]ボタンクリック", "", "")
+
+        Dim ds As New DataSet1
+        Using cls As New MyDataBase
+            cls.Fill選挙M(ds)
+        End Using
+
+        Dim fileCount As Integer = 0
+        Dim CsvFileName As String = ""
+        For Each tbl選挙MRow As DataSet1.選挙MRow In ds.選挙M
+
+            ' Cleared for each election so one row's file count cannot carry into the next.
+            fileCount = 0
+
+            Using cls As New MyFile
+                '一旦集計は行っている前提
+                '23:59のデータ必要なし
+                cls.Fill日時投票数(tbl選挙MRow.選挙ID.TrimEnd, ds, True, ChkAll.Checked, fileCount, CsvFileName)
+            End Using
+
+            If fileCount > 0 Then
+                Using cls As New MyFile
+                    'リスト格納
+                    cls.Add集計済ファイル(CsvFileName, fileCount)
+                End Using
+            End If
+
+        Next
+
+        Dim mBakupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
+        Dim mExcelTemplateFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "集計結果報告書(時間計).xls"
+
+        Using cls As New MyExcel
+            ' This shares the daily output method; True is the hourly setting, matching the flag
+            ' passed to Fill日時投票数.
+            cls.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, True, ChkAll.Checked)
+        End Using
+
+
+        DownloadExcel(mBakupFilePath)
+
+    End Sub
+
+    Private Sub DownloadExcel(ByVal filePath As String)
+
+        Response.Clear()
+
+        Dim mFileName As String = MyProperty.システムＭ.選挙コード
+        If ChkAll.Checked = False Then
+            ' Unchecked means only the current polling place, so its code goes into the download
+            ' name.
+            mFileName = mFileName + MyProperty.システムＭ.投票所コード
+        End If
+
+        mFileName = mFileName + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmm") + ".xls"
+
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(mFileName))
+        Response.ContentType = "application/msexcel"
+
+        Response.WriteFile(filePath)
+        ' Stops the page so no markup follows the spreadsheet in the response.
+        Response.End()
+
+    End Sub
+
+
+    Private Sub btnBack_ServerClick(sender As Object, e As EventArgs) Handles btnBack.ServerClick
+
+        logger.Log("操作", logProcessForm + "　[もどる]ボタンクリック", "", "")
+
+        Response.Redirect("Menu.aspx")
+
+    End Sub
+
+End Class
