@@ -4,7 +4,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' テスト用：配信中のサイトをブラウザのように操作する（クッキー保持、リダイレクト追従、フォームのポストバック）。
+''' テスト用：配信中のサイトをブラウザのように操作する（クッキー保持、Referer 送信、リダイレクト追従、フォームのポストバック）。
 ''' 基底アドレスは環境変数 ALNERIA_WEB_URL（既定 http://127.0.0.1:8080/）。
 ''' </summary>
 Public Class SiteClient
@@ -118,13 +118,16 @@ Public Class SiteClient
     End Function
 
     ' 要求を送り、リダイレクトを GET で追う（最大10回）。
+    ' ブラウザと同じく、現在のページを Referer として送る（Error.aspx などが参照する）。
     Private Sub Send(target As Uri, body As Byte(), type As String)
+        Dim referer As String = Url
         For hop As Integer = 0 To 10
             Dim req = CType(WebRequest.Create(target), HttpWebRequest)
             req.AllowAutoRedirect = False
             req.CookieContainer = cookies
             req.Timeout = 120000
             req.ServicePoint.Expect100Continue = False
+            If referer <> "" Then req.Referer = referer
             If body IsNot Nothing Then
                 req.Method = "POST"
                 req.ContentType = type
