@@ -1,0 +1,20 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="alneRia.Web.UpdateStatus" %>
+<!DOCTYPE html>
+<html>
+<head id="Head1" runat="server">
+    <meta charset="utf-8" />
+    <title>投票制御フラグ設定</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <h1>投票制御フラグ設定</h1>
+        <p><asp:RadioButton ID="Rdo1" runat="server" GroupName="Rdo" Text="1" /><br />
+            <asp:RadioButton ID="Rdo2" runat="server" GroupName="Rdo" Text="2（受付中）" /><br />
+            <asp:RadioButton ID="Rdo3" runat="server" GroupName="Rdo" Text="3" /><br />
+            <asp:RadioButton ID="Rdo4" runat="server" GroupName="Rdo" Text="4" /></p>
+        <p><asp:Button ID="BtnUpdate" runat="server" Text="更新" /></p>
+        <p><asp:Label ID="LblMessage" runat="server" ForeColor="Red" /></p>
+        <p><a id="btnBack" runat="server" href="#">もどる</a></p>
+    </form>
+</body>
+</html>
