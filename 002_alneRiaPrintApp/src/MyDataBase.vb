@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 ''' Data access for 投票券T and 投票T. Each call picks SqlClient or OleDb from the provider name of the
 ''' configured connection and opens and closes its own connection.
 ''' </summary>
-Public Class MyDataBase
+Public Partial Class MyDataBase
     Implements IDisposable
 
 #Region " 定数宣言 "

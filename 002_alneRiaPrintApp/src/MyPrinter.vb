@@ -50,7 +50,7 @@ Public Class MyPrinter
         Dim qrToInt As String = qrValues(0)
         Dim qrShow As String = qrValues(1)
 
-        Dim strprint As New Text.StringBuilder
+        Dim strprint As New System.Text.StringBuilder
         strprint.Append("投票券")
         strprint.Append(Environment.NewLine)
         strprint.Append(MyProperty.システムＭ.選挙コード名称)
