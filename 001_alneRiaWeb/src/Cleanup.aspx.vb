@@ -135,6 +135,8 @@ Public Class Cleanup
         ElseIf Me.TxtPass2.Text.Trim = MyProperty.システムＭ.管理者パスワード Then
 
             '初期化処理
+            ' MyFile reads the vote folders from 選挙M, which DeleteAll empties, so it reads them first.
+            Using fileManager As New MyFile : End Using
             Using dbManager As New MyDataBase
                 ' Same steps as the vote-data wipe, except that DeleteAll is called. The file
                 ' deletion that follows is identical.
