@@ -497,6 +497,34 @@ Public Class MyExcel
             .CloseBook(True)
         End With
     End Sub
+    Public Sub Output投票所M(ByVal saveFilePath As String, ByVal baseFilePath As String, ByVal ds As DataSet1)
+        With L_XlsCreator1
+
+            Dim ret As Integer = .OpenBook(saveFilePath, baseFilePath)
+            If ret < 0 Then Throw New Exception("テンプレートEXCELファイルが取得できませんでした。")
+            Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
+            Dim rowIdx As Integer = dataRow.Height
+            Dim colCnt As Integer = 1
+            Dim idx As Integer = 0
+            Dim i As Integer = 0
+            For Each r As 投票所MRow In ds.投票所M
+                idx = rowIdx + i
+                .Pos(dataRow.Width, dataRow.Height, colCnt, dataRow.Height).Copy()
+                .Pos(dataRow.Width, idx).Paste()
+
+                .Pos(0, idx).Str = r.投票所コード.TrimEnd()
+                .Pos(1, idx).Str = r.投票所名称
+                i += 1
+            Next
+            With .Pos(dataRow.Width, dataRow.Height, colCnt, idx).Attr
+                .LineTop = xlLineStyle.xlLineIn
+                .LineBottom = xlLineStyle.xlLineIn
+                .LineLeft = xlLineStyle.xlLineIn
+                .LineRight = xlLineStyle.xlLineIn
+            End With
+            .CloseBook(True)
+        End With
+    End Sub
     Public Sub Output投票T(ByVal saveFilePath As String, ByVal baseFilePath As String, ByVal ds As DataSet1)
         With L_XlsCreator1
 
@@ -604,6 +632,19 @@ Public Class MyExcel
             Dim lastNum As Integer = GetMaxRowCount(L_XlsCreator1)
             For i As Integer = 1 To lastNum
                 ds.会員M.Add会員MRow(.Pos(0, i).Str, .Pos(1, i).Str, .Pos(2, i).Long, .Pos(3, i).Str, .Pos(4, i).Str, .Pos(5, i).Str)
+            Next
+
+            .CloseBook(True)
+        End With
+    End Sub
+
+    Public Sub Read投票所M(ByVal filePath As String, ByVal ds As DataSet1)
+        With L_XlsCreator1
+            .ReadBook(filePath)
+
+            Dim lastNum As Integer = GetMaxRowCount(L_XlsCreator1)
+            For i As Integer = 1 To lastNum
+                ds.投票所M.Add投票所MRow(.Pos(0, i).Str, .Pos(1, i).Str)
             Next
 
             .CloseBook(True)
