@@ -1,0 +1,1 @@
+<%@ Application Inherits="alneRia.Web.Global_asax" Language="C#" %>

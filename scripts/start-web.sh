@@ -1,0 +1,59 @@
+#!/bin/bash
+# Starts the web part (001_alneRiaWeb): the database stand-in if it isn't running, a build of the
+# web part if its output is missing or older than its sources, Debian's mono FastCGI server for the
+# site root 001_alneRiaWeb/src and nginx in front of it (001_alneRiaWeb/host/nginx.conf, a second
+# nginx with its own pid/log/temp folders under data/web), then waits until the site answers and
+# prints its address.
+set -e
+cd "$(dirname "$0")/.."
+ROOT=$(pwd)
+SITE=001_alneRiaWeb/src
+CONF=001_alneRiaWeb/host/nginx.conf
+RUN=data/web
+LISTEN=$(sed -n 's/^ *listen  *\([0-9.]*:[0-9]*\);.*/\1/p' $CONF | head -1)
+FCGI=$(sed -n 's/^ *fastcgi_pass  *\([0-9.]*:[0-9]*\);.*/\1/p' $CONF | head -1)
+URL="http://$LISTEN/"
+export MONO_IOMAP=all
+mkdir -p $RUN
+
+listening() { (exec 3<>"/dev/tcp/${1%:*}/${1#*:}") 2>/dev/null; }
+
+bash scripts/start-db.sh
+
+# Build when the site's assembly is missing or a source it compiles is newer.
+DLL=$SITE/bin/alneRiaWeb.dll
+if [ ! -f $DLL ] || [ -n "$(find $SITE 002_alneRiaPrintApp/src stubs -name '*.vb' -newer $DLL -o -name '*.vbproj' -newer $DLL | grep -v '/obj/' | head -1)" ]; then
+    flock /tmp/alneria-build.lock dotnet build $SITE/alneRiaWeb.vbproj -nologo -v q
+fi
+
+# Folders the site needs: temp (MyExcel lists it) and 集計済フォルダパス & 選挙コード (the report pages list it).
+mkdir -p $SITE/temp
+python3 - "$ROOT/data/alneRiaDb.sqlite" <<'PY' | while IFS= read -r d; do [ -n "$d" ] && mkdir -p "$d"; done
+import sqlite3, sys
+db = sqlite3.connect(sys.argv[1])
+v = dict(db.execute("SELECT 項目名, 値 FROM システムM WHERE 項目名 IN ('集計済フォルダパス', '選挙コード')").fetchall())
+if v.get('集計済フォルダパス'):
+    print((v['集計済フォルダパス'] + v.get('選挙コード', '')).replace('\\', '/'))
+PY
+
+if ! listening $FCGI; then
+    (cd $SITE && setsid nohup fastcgi-mono-server4 --applications=/:"$ROOT/$SITE" --socket=tcp:$FCGI \
+        --logfile="$ROOT/$RUN/fastcgi.log" --loglevels=Standard > "$ROOT/$RUN/fastcgi.out" 2>&1 < /dev/null &
+     echo $! > "$ROOT/$RUN/fastcgi.pid")
+    for i in $(seq 1 60); do listening $FCGI && break; sleep 0.5; done
+fi
+if ! listening $LISTEN; then
+    nginx -p "$ROOT/" -c $CONF -e $RUN/error.log
+fi
+
+# The first request compiles the pages: wait until the start page answers.
+for i in $(seq 1 240); do
+    code=$(curl -s -o /dev/null -w '%{http_code}' "${URL}Default.aspx" || true)
+    [ "$code" = 200 ] && break
+    sleep 0.5
+done
+if [ "$code" != 200 ]; then
+    echo "the site at $URL does not answer (HTTP $code); see $RUN/fastcgi.log and $RUN/error.log" >&2
+    exit 1
+fi
+echo "Web site: $URL"
