@@ -21,4 +21,5 @@ run() {
     flock /tmp/alneria-test.lock dotnet test "$1" --no-build -nologo || FAILED=1
 }
 run 002_alneRiaPrintApp/tests/alneRiaPrintApp.Tests.vbproj
+run 001_alneRiaWeb/tests/alneRiaWeb.Tests.vbproj
 exit $FAILED
