@@ -57,7 +57,7 @@ Public Class _Default : Inherits System.Web.UI.Page
             End If
 
             ' Internet voting keeps the start button. On-site voting hides it and moves to
-            ' Login.aspx after 5000 ms. location.replace keeps this page out of the browser
+            ' Login1.aspx (the barcode login) after 5000 ms. location.replace keeps this page out of the browser
             ' history.
             If MyProperty.システムＭ.Isインターネット投票型 Then
                 PnlProgress.Visible = False
@@ -74,7 +74,7 @@ Public Class _Default : Inherits System.Web.UI.Page
                 LtlTimerOff.Text = "<APPLET CODE="" TimerOff.class"" ARCHIVE="" TimerOff.jar"" WIDTH="" 0"" HEIGHT="" 0""></APPLET>"
 
                 'メニューへ自動遷移
-                body1.Attributes("onload") = "setTimeout('location.replace(""Login.aspx"");', 5000);"
+                body1.Attributes("onload") = "setTimeout('location.replace(""Login1.aspx"");', 5000);"
             End If
 
         End If
@@ -82,7 +82,7 @@ Public Class _Default : Inherits System.Web.UI.Page
 
     Private Sub btnLogin_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLogin.ServerClick
         logger.Log("操作", logProcessForm & "　[" & btnLogin.InnerText & "]ボタンクリック", "", "")
-        ' This goes to Login2.aspx, not to Login.aspx, which the on-site auto move uses.
+        ' This goes to Login2.aspx, not to Login1.aspx, which the on-site auto move uses.
         Response.Redirect("Login2.aspx")
 
     End Sub
