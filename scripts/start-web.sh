@@ -37,9 +37,9 @@ if v.get('集計済フォルダパス'):
 PY
 
 if ! listening $FCGI; then
-    (cd $SITE && setsid nohup fastcgi-mono-server4 --applications=/:"$ROOT/$SITE" --socket=tcp:$FCGI \
-        --logfile="$ROOT/$RUN/fastcgi.log" --loglevels=Standard > "$ROOT/$RUN/fastcgi.out" 2>&1 < /dev/null &
-     echo $! > "$ROOT/$RUN/fastcgi.pid")
+    (cd $SITE && setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
+        --applications=/:"$ROOT/$SITE" --socket=tcp:$FCGI --logfile="$ROOT/$RUN/fastcgi.log" --loglevels=Standard \
+        > "$ROOT/$RUN/fastcgi.out" 2>&1 < /dev/null &)
     for i in $(seq 1 60); do listening $FCGI && break; sleep 0.5; done
 fi
 if ! listening $LISTEN; then

@@ -1,11 +1,12 @@
 #!/bin/bash
-# Sets up the machine (scripts/setup.sh), builds, starts the database stand-in, an X display
+# Sets up the machine (scripts/setup.sh), builds, starts the database stand-in, the web site, an X display
 # (Xvfb) when none is set, and runs every test project. Exits non-zero when anything fails.
 set -e
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 bash scripts/setup.sh
 bash scripts/start-db.sh
+bash scripts/start-web.sh
 
 if [ -z "$DISPLAY" ]; then
     export DISPLAY=:93
