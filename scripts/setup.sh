@@ -3,7 +3,7 @@
 # when one is missing) and makes CUPS-PDF the default printer (cupsd started if it isn't running),
 # so that tickets printed through PrintDocument land as PDF files in ~/PDF.
 set -e
-PACKAGES="mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf xvfb libsqlite3-0 libgdiplus curl"
+PACKAGES="mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf xvfb libsqlite3-0 libgdiplus poppler-utils curl"
 MISSING=""
 for p in $PACKAGES; do
     dpkg -s $p > /dev/null 2>&1 || MISSING="$MISSING $p"
