@@ -106,7 +106,7 @@ Public Class CheckTohyoInfo : Inherits Page
             cName.Clear()
 
             ' ----- データを照合する（投票券T -> 投票T） -----
-            Dim cRow() As DataSet1.投票TRow = CType(ds.投票T.Select("投票券番号 = " & oRow.投票券番号), DataSet1.投票TRow())
+            Dim cRow() As DataSet1.投票TRow = CType(ds.投票T.Select("投票券番号 = '" & oRow.投票券番号 & "'"), DataSet1.投票TRow())
             ' Files match by trimmed ballot number in Value; Key holds the election ID that
             ' CheckTohyoData compares.
             Dim cItem As IEnumerable(Of KeyValuePair(Of String, String)) = cHash.Where(Function(n) n.Value = oRow.投票券番号.Trim)
