@@ -10,7 +10,8 @@ bash scripts/start-web.sh
 
 if [ -z "$DISPLAY" ]; then
     export DISPLAY=:93
-    if [ ! -e /tmp/.X11-unix/X93 ]; then
+    if ! pgrep -f "^Xvfb :93 " > /dev/null; then
+        rm -f /tmp/.X93-lock /tmp/.X11-unix/X93
         Xvfb $DISPLAY -screen 0 1280x1024x24 -nolisten tcp > /dev/null 2>&1 &
         for i in $(seq 1 40); do [ -e /tmp/.X11-unix/X93 ] && break; sleep 0.25; done
     fi
