@@ -8,7 +8,7 @@
 <body id="body1" runat="server">
     <form id="form1" runat="server">
         <h1>投票券のバーコードを読み取ってください</h1>
-        <p><asp:TextBox ID="TxtBarcode" runat="server" autocomplete="off" /></p>
+        <p><asp:TextBox ID="TxtBarcode" runat="server" autocomplete="off" onfocus="this.select()" /></p>
         <p><asp:Label ID="LblMessage" runat="server" ForeColor="Red" /></p>
     </form>
 </body>
