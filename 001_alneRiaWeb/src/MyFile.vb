@@ -65,9 +65,15 @@ Public Class MyFile
                                       ByVal 候補者ID As String, ByVal 候補者名称 As String, ByVal 投票数 As String) As String
         Dim now As DateTime = DateTime.Now
         Dim line As String = String.Join(",", 選挙ID, 選挙名称, 候補者ID, 候補者名称, 投票数, now.ToString(CON_日時書式, Globalization.CultureInfo.InvariantCulture))
-        If MyProperty.システムＭ.暗号化制御フラグ = "1" Then
-            line = Convert.ToBase64String(ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(line), Nothing, DataProtectionScope.LocalMachine))
-        End If
+        Try
+            If MyProperty.システムＭ.暗号化制御フラグ = "1" Then
+                line = Convert.ToBase64String(ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(line), Nothing, DataProtectionScope.LocalMachine))
+            End If
+        Catch ex As Exception
+            ' Nothing can be written, so the caller takes the vote back as for two failed copies.
+            MyLog.AddWarningLog(MyMessage.ログ.投票ファイル両方出力失敗 & " " & ex.Message)
+            Return MyMessage.ログ.投票ファイル両方出力失敗
+        End Try
         Return Me.Write共通(now.ToString("yyyyMMdd"), fileName, line, MyMessage.ログ.投票ファイル両方出力失敗, _
                           MyMessage.ログ.投票ファイル出力失敗, MyMessage.ログ.投票副ファイル出力失敗, MyMessage.ログ.投票バックアップファイル出力失敗)
     End Function
