@@ -22,7 +22,7 @@ bash scripts/start-db.sh
 
 # Build when the site's assembly is missing or a source it compiles is newer.
 DLL=$SITE/bin/alneRiaWeb.dll
-if [ ! -f $DLL ] || [ -n "$(find $SITE 002_alneRiaPrintApp/src stubs -name '*.vb' -newer $DLL -o -name '*.vbproj' -newer $DLL | grep -v '/obj/' | head -1)" ]; then
+if [ ! -f $DLL ] || [ -n "$(find $SITE 002_alneRiaPrintApp/src/DataSet1.vb 002_alneRiaPrintApp/src/MyDataBase.vb stubs/Logger stubs/ExcelCreator -name '*.vb' -newer $DLL -o -name '*.vbproj' -newer $DLL | grep -v '/obj/' | head -1)" ]; then
     flock /tmp/alneria-build.lock dotnet build $SITE/alneRiaWeb.vbproj -nologo -v q
 fi
 
