@@ -17,6 +17,9 @@ export MONO_IOMAP=all
 mkdir -p $RUN
 
 listening() { (exec 3<>"/dev/tcp/${1%:*}/${1#*:}") 2>/dev/null; }
+# The servers outlive this script: they must not keep a descriptor it inherited (e.g. the lock file of a
+# caller's flock, which they would then hold for good).
+closefds() { for fd in $(ls /proc/$BASHPID/fd); do [ "$fd" -gt 2 ] && eval "exec $fd>&-"; done 2>/dev/null; true; }
 
 bash scripts/start-db.sh
 
@@ -37,13 +40,13 @@ if v.get('集計済フォルダパス'):
 PY
 
 if ! listening $FCGI; then
-    (cd $SITE && setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
+    (closefds; cd $SITE && setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
         --applications=/:"$ROOT/$SITE" --socket=tcp:$FCGI --logfile="$ROOT/$RUN/fastcgi.log" --loglevels=Standard \
         > "$ROOT/$RUN/fastcgi.out" 2>&1 < /dev/null &)
     for i in $(seq 1 60); do listening $FCGI && break; sleep 0.5; done
 fi
 if ! listening $LISTEN; then
-    nginx -p "$ROOT/" -c $CONF -e $RUN/error.log
+    (closefds; nginx -p "$ROOT/" -c $CONF -e $RUN/error.log)
 fi
 
 # The first request compiles the pages: wait until the start page answers.
