@@ -1,9 +1,10 @@
 #!/bin/bash
 # Sets up the machine: installs the Debian packages the project needs (apt-get update first, only
 # when one is missing) and makes CUPS-PDF the default printer (cupsd started if it isn't running),
-# so that tickets printed through PrintDocument land as PDF files in ~/PDF.
+# so that tickets printed through PrintDocument land as PDF files in ~/PDF. fonts-ipafont-gothic gives
+# the tickets' Japanese text (font "ＭＳ Ｐゴシック", which fontconfig substitutes) its glyphs.
 set -e
-PACKAGES="mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf xvfb libsqlite3-0 libgdiplus poppler-utils curl"
+PACKAGES="mono-complete mono-fastcgi-server4 nginx cups printer-driver-cups-pdf xvfb libsqlite3-0 libgdiplus fonts-ipafont-gothic poppler-utils curl"
 MISSING=""
 for p in $PACKAGES; do
     dpkg -s $p > /dev/null 2>&1 || MISSING="$MISSING $p"
