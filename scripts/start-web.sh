@@ -29,15 +29,12 @@ if [ ! -f $DLL ] || [ -n "$(find $SITE 002_alneRiaPrintApp/src/DataSet1.vb 002_a
     flock /tmp/alneria-build.lock dotnet build $SITE/alneRiaWeb.vbproj -nologo -v q
 fi
 
-# Folders the site needs: temp (MyExcel lists it) and 集計済フォルダパス & 選挙コード (the report pages list it).
+# Folders the site needs: temp (MyExcel lists it) and 集計済フォルダパス & 選挙コード from the seed's
+# settings (the report pages list it).
 mkdir -p $SITE/temp
-python3 - "$ROOT/data/alneRiaDb.sqlite" <<'PY' | while IFS= read -r d; do [ -n "$d" ] && mkdir -p "$d"; done
-import sqlite3, sys
-db = sqlite3.connect(sys.argv[1])
-v = dict(db.execute("SELECT 項目名, 値 FROM システムM WHERE 項目名 IN ('集計済フォルダパス', '選挙コード')").fetchall())
-if v.get('集計済フォルダパス'):
-    print((v['集計済フォルダパス'] + v.get('選挙コード', '')).replace('\\', '/'))
-PY
+seed() { sed -n "s/^('$1', '\([^']*\)'.*/\1/p" db/seed.sql; }
+DONE_DIR="$(seed 集計済フォルダパス)" CODE="$(seed 選挙コード)"
+[ -z "$DONE_DIR" ] || (cd $SITE && mkdir -p "$DONE_DIR$CODE")
 
 if ! listening $FCGI; then
     (closefds; cd $SITE && setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
