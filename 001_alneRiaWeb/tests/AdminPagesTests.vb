@@ -254,8 +254,8 @@ Public Class AdminPagesTests
         Assert.Equal(saved("投票券T").Rows.Count, Count("投票券T"))
         Assert.Equal(saved("会員M").Rows.Count, Count("会員M"))
 
-        AddTicket("0000001")
-        AddVote("0000001", Master("選挙ID"))
+        AddTicket("9990601")
+        AddVote("9990601", Master("選挙ID"))
         Dim vote = PutFile("vote.txt")
         c.Submit("BtnClear1", "投票データ初期化", "TxtPass1", Sys("管理者パスワード"))
         Assert.Contains("投票データの初期化が正常に終了しました。", c.Html)
