@@ -89,30 +89,6 @@ Partial Public Class DataSet1
     Partial Public Class システムMDataTable
         Inherits TypedTable(Of システムMRow)
 
-        Public ReadOnly Property 項目名Column As DataColumn
-            Get
-                Return Me.Columns("項目名")
-            End Get
-        End Property
-
-        Public ReadOnly Property 値Column As DataColumn
-            Get
-                Return Me.Columns("値")
-            End Get
-        End Property
-
-        Public ReadOnly Property 備考Column As DataColumn
-            Get
-                Return Me.Columns("備考")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示順Column As DataColumn
-            Get
-                Return Me.Columns("表示順")
-            End Get
-        End Property
-
         Public Sub New()
             MyBase.New("システムM")
             Me.Columns.Add("項目名", GetType(String))
@@ -122,15 +98,7 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("項目名")}
         End Sub
 
-        Public Function NewシステムMRow() As システムMRow
-            Return CType(Me.NewRow(), システムMRow)
-        End Function
-
-        Public Overloads Sub AddシステムMRow(ByVal row As システムMRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function AddシステムMRow(ByVal 項目名 As String, ByVal 値 As String, ByVal 備考 As String, ByVal 表示順 As Integer) As システムMRow
+        Public Function AddシステムMRow(ByVal 項目名 As String, ByVal 値 As String, ByVal 備考 As String, ByVal 表示順 As Integer) As システムMRow
             Return Me.AddRowValues(New Object() {項目名, 値, 備考, 表示順})
         End Function
 
@@ -186,87 +154,10 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is値Null() As Boolean
-            Return IsNull("値")
-        End Function
-
-        Public Sub Set値Null()
-            Me("値") = Convert.DBNull
-        End Sub
-
-        Public Function Is備考Null() As Boolean
-            Return IsNull("備考")
-        End Function
-
-        Public Sub Set備考Null()
-            Me("備考") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示順Null() As Boolean
-            Return IsNull("表示順")
-        End Function
-
-        Public Sub Set表示順Null()
-            Me("表示順") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 選挙MDataTable
         Inherits TypedTable(Of 選挙MRow)
-
-        Public ReadOnly Property 選挙IDColumn As DataColumn
-            Get
-                Return Me.Columns("選挙ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 選挙名称Column As DataColumn
-            Get
-                Return Me.Columns("選挙名称")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示フラグColumn As DataColumn
-            Get
-                Return Me.Columns("表示フラグ")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示順Column As DataColumn
-            Get
-                Return Me.Columns("表示順")
-            End Get
-        End Property
-
-        Public ReadOnly Property 一覧表示パターンColumn As DataColumn
-            Get
-                Return Me.Columns("一覧表示パターン")
-            End Get
-        End Property
-
-        Public ReadOnly Property 単票表示パターンColumn As DataColumn
-            Get
-                Return Me.Columns("単票表示パターン")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("選挙M")
@@ -282,20 +173,8 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("選挙ID")}
         End Sub
 
-        Public Function New選挙MRow() As 選挙MRow
-            Return CType(Me.NewRow(), 選挙MRow)
-        End Function
-
-        Public Overloads Sub Add選挙MRow(ByVal row As 選挙MRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add選挙MRow(ByVal 選挙ID As String, ByVal 選挙名称 As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 一覧表示パターン As Integer, ByVal 単票表示パターン As Integer, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 選挙MRow
+        Public Function Add選挙MRow(ByVal 選挙ID As String, ByVal 選挙名称 As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 一覧表示パターン As Integer, ByVal 単票表示パターン As Integer, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 選挙MRow
             Return Me.AddRowValues(New Object() {選挙ID, 選挙名称, 表示フラグ, 表示順, 一覧表示パターン, 単票表示パターン, 予備１, 予備２, 予備３})
-        End Function
-
-        Public Function FindBy選挙ID(ByVal 選挙ID As String) As 選挙MRow
-            Return Me.FindRow(選挙ID)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
@@ -391,127 +270,14 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is選挙名称Null() As Boolean
-            Return IsNull("選挙名称")
-        End Function
-
-        Public Sub Set選挙名称Null()
-            Me("選挙名称") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示フラグNull() As Boolean
-            Return IsNull("表示フラグ")
-        End Function
-
-        Public Sub Set表示フラグNull()
-            Me("表示フラグ") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示順Null() As Boolean
-            Return IsNull("表示順")
-        End Function
-
-        Public Sub Set表示順Null()
-            Me("表示順") = Convert.DBNull
-        End Sub
-
-        Public Function Is一覧表示パターンNull() As Boolean
-            Return IsNull("一覧表示パターン")
-        End Function
-
-        Public Sub Set一覧表示パターンNull()
-            Me("一覧表示パターン") = Convert.DBNull
-        End Sub
-
-        Public Function Is単票表示パターンNull() As Boolean
-            Return IsNull("単票表示パターン")
-        End Function
-
-        Public Sub Set単票表示パターンNull()
-            Me("単票表示パターン") = Convert.DBNull
-        End Sub
-
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 政党MDataTable
         Inherits TypedTable(Of 政党MRow)
-
-        Public ReadOnly Property 政党IDColumn As DataColumn
-            Get
-                Return Me.Columns("政党ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 政党名称Column As DataColumn
-            Get
-                Return Me.Columns("政党名称")
-            End Get
-        End Property
-
-        Public ReadOnly Property 政党名略称Column As DataColumn
-            Get
-                Return Me.Columns("政党名略称")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示フラグColumn As DataColumn
-            Get
-                Return Me.Columns("表示フラグ")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示順Column As DataColumn
-            Get
-                Return Me.Columns("表示順")
-            End Get
-        End Property
-
-        Public ReadOnly Property 画像ファイル名Column As DataColumn
-            Get
-                Return Me.Columns("画像ファイル名")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("政党M")
@@ -527,20 +293,8 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("政党ID")}
         End Sub
 
-        Public Function New政党MRow() As 政党MRow
-            Return CType(Me.NewRow(), 政党MRow)
-        End Function
-
-        Public Overloads Sub Add政党MRow(ByVal row As 政党MRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add政党MRow(ByVal 政党ID As String, ByVal 政党名称 As String, ByVal 政党名略称 As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 画像ファイル名 As String, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 政党MRow
+        Public Function Add政党MRow(ByVal 政党ID As String, ByVal 政党名称 As String, ByVal 政党名略称 As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 画像ファイル名 As String, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 政党MRow
             Return Me.AddRowValues(New Object() {政党ID, 政党名称, 政党名略称, 表示フラグ, 表示順, 画像ファイル名, 予備１, 予備２, 予備３})
-        End Function
-
-        Public Function FindBy政党ID(ByVal 政党ID As String) As 政党MRow
-            Return Me.FindRow(政党ID)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
@@ -636,163 +390,14 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is政党名称Null() As Boolean
-            Return IsNull("政党名称")
-        End Function
-
-        Public Sub Set政党名称Null()
-            Me("政党名称") = Convert.DBNull
-        End Sub
-
-        Public Function Is政党名略称Null() As Boolean
-            Return IsNull("政党名略称")
-        End Function
-
-        Public Sub Set政党名略称Null()
-            Me("政党名略称") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示フラグNull() As Boolean
-            Return IsNull("表示フラグ")
-        End Function
-
-        Public Sub Set表示フラグNull()
-            Me("表示フラグ") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示順Null() As Boolean
-            Return IsNull("表示順")
-        End Function
-
-        Public Sub Set表示順Null()
-            Me("表示順") = Convert.DBNull
-        End Sub
-
-        Public Function Is画像ファイル名Null() As Boolean
-            Return IsNull("画像ファイル名")
-        End Function
-
-        Public Sub Set画像ファイル名Null()
-            Me("画像ファイル名") = Convert.DBNull
-        End Sub
-
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 候補者MDataTable
         Inherits TypedTable(Of 候補者MRow)
-
-        Public ReadOnly Property 選挙IDColumn As DataColumn
-            Get
-                Return Me.Columns("選挙ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者IDColumn As DataColumn
-            Get
-                Return Me.Columns("候補者ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者名称Column As DataColumn
-            Get
-                Return Me.Columns("候補者名称")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者名称かなColumn As DataColumn
-            Get
-                Return Me.Columns("候補者名称かな")
-            End Get
-        End Property
-
-        Public ReadOnly Property 政党IDColumn As DataColumn
-            Get
-                Return Me.Columns("政党ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示フラグColumn As DataColumn
-            Get
-                Return Me.Columns("表示フラグ")
-            End Get
-        End Property
-
-        Public ReadOnly Property 表示順Column As DataColumn
-            Get
-                Return Me.Columns("表示順")
-            End Get
-        End Property
-
-        Public ReadOnly Property 画像ファイル名Column As DataColumn
-            Get
-                Return Me.Columns("画像ファイル名")
-            End Get
-        End Property
-
-        Public ReadOnly Property 画像ファイル名２Column As DataColumn
-            Get
-                Return Me.Columns("画像ファイル名２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 画像ファイル名３Column As DataColumn
-            Get
-                Return Me.Columns("画像ファイル名３")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者名称２Column As DataColumn
-            Get
-                Return Me.Columns("候補者名称２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者名称３Column As DataColumn
-            Get
-                Return Me.Columns("候補者名称３")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("候補者M")
@@ -814,20 +419,8 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("選挙ID"), Me.Columns("候補者ID")}
         End Sub
 
-        Public Function New候補者MRow() As 候補者MRow
-            Return CType(Me.NewRow(), 候補者MRow)
-        End Function
-
-        Public Overloads Sub Add候補者MRow(ByVal row As 候補者MRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add候補者MRow(ByVal 選挙ID As String, ByVal 候補者ID As String, ByVal 候補者名称 As String, ByVal 候補者名称かな As String, ByVal 政党ID As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 画像ファイル名 As String, ByVal 画像ファイル名２ As String, ByVal 画像ファイル名３ As String, ByVal 候補者名称２ As String, ByVal 候補者名称３ As String, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 候補者MRow
+        Public Function Add候補者MRow(ByVal 選挙ID As String, ByVal 候補者ID As String, ByVal 候補者名称 As String, ByVal 候補者名称かな As String, ByVal 政党ID As String, ByVal 表示フラグ As Integer, ByVal 表示順 As Integer, ByVal 画像ファイル名 As String, ByVal 画像ファイル名２ As String, ByVal 画像ファイル名３ As String, ByVal 候補者名称２ As String, ByVal 候補者名称３ As String, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 候補者MRow
             Return Me.AddRowValues(New Object() {選挙ID, 候補者ID, 候補者名称, 候補者名称かな, 政党ID, 表示フラグ, 表示順, 画像ファイル名, 画像ファイル名２, 画像ファイル名３, 候補者名称２, 候補者名称３, 予備１, 予備２, 予備３})
-        End Function
-
-        Public Function FindBy選挙ID候補者ID(ByVal 選挙ID As String, ByVal 候補者ID As String) As 候補者MRow
-            Return Me.FindRow(選挙ID, 候補者ID)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
@@ -977,149 +570,14 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is候補者名称Null() As Boolean
-            Return IsNull("候補者名称")
-        End Function
-
-        Public Sub Set候補者名称Null()
-            Me("候補者名称") = Convert.DBNull
-        End Sub
-
-        Public Function Is候補者名称かなNull() As Boolean
-            Return IsNull("候補者名称かな")
-        End Function
-
-        Public Sub Set候補者名称かなNull()
-            Me("候補者名称かな") = Convert.DBNull
-        End Sub
-
-        Public Function Is政党IDNull() As Boolean
-            Return IsNull("政党ID")
-        End Function
-
-        Public Sub Set政党IDNull()
-            Me("政党ID") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示フラグNull() As Boolean
-            Return IsNull("表示フラグ")
-        End Function
-
-        Public Sub Set表示フラグNull()
-            Me("表示フラグ") = Convert.DBNull
-        End Sub
-
-        Public Function Is表示順Null() As Boolean
-            Return IsNull("表示順")
-        End Function
-
-        Public Sub Set表示順Null()
-            Me("表示順") = Convert.DBNull
-        End Sub
-
-        Public Function Is画像ファイル名Null() As Boolean
-            Return IsNull("画像ファイル名")
-        End Function
-
-        Public Sub Set画像ファイル名Null()
-            Me("画像ファイル名") = Convert.DBNull
-        End Sub
-
-        Public Function Is画像ファイル名２Null() As Boolean
-            Return IsNull("画像ファイル名２")
-        End Function
-
-        Public Sub Set画像ファイル名２Null()
-            Me("画像ファイル名２") = Convert.DBNull
-        End Sub
-
-        Public Function Is画像ファイル名３Null() As Boolean
-            Return IsNull("画像ファイル名３")
-        End Function
-
-        Public Sub Set画像ファイル名３Null()
-            Me("画像ファイル名３") = Convert.DBNull
-        End Sub
-
-        Public Function Is候補者名称２Null() As Boolean
-            Return IsNull("候補者名称２")
-        End Function
-
-        Public Sub Set候補者名称２Null()
-            Me("候補者名称２") = Convert.DBNull
-        End Sub
-
-        Public Function Is候補者名称３Null() As Boolean
-            Return IsNull("候補者名称３")
-        End Function
-
-        Public Sub Set候補者名称３Null()
-            Me("候補者名称３") = Convert.DBNull
-        End Sub
-
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 会員MDataTable
         Inherits TypedTable(Of 会員MRow)
-
-        Public ReadOnly Property ユーザIDColumn As DataColumn
-            Get
-                Return Me.Columns("ユーザID")
-            End Get
-        End Property
-
-        Public ReadOnly Property パスワードColumn As DataColumn
-            Get
-                Return Me.Columns("パスワード")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票数Column As DataColumn
-            Get
-                Return Me.Columns("投票数")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("会員M")
@@ -1132,20 +590,8 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("ユーザID")}
         End Sub
 
-        Public Function New会員MRow() As 会員MRow
-            Return CType(Me.NewRow(), 会員MRow)
-        End Function
-
-        Public Overloads Sub Add会員MRow(ByVal row As 会員MRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add会員MRow(ByVal ユーザID As String, ByVal パスワード As String, ByVal 投票数 As Integer, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 会員MRow
+        Public Function Add会員MRow(ByVal ユーザID As String, ByVal パスワード As String, ByVal 投票数 As Integer, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 会員MRow
             Return Me.AddRowValues(New Object() {ユーザID, パスワード, 投票数, 予備１, 予備２, 予備３})
-        End Function
-
-        Public Function FindByユーザID(ByVal ユーザID As String) As 会員MRow
-            Return Me.FindRow(ユーザID)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
@@ -1214,61 +660,14 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function IsパスワードNull() As Boolean
-            Return IsNull("パスワード")
-        End Function
-
-        Public Sub SetパスワードNull()
-            Me("パスワード") = Convert.DBNull
-        End Sub
-
-        Public Function Is投票数Null() As Boolean
-            Return IsNull("投票数")
-        End Function
-
-        Public Sub Set投票数Null()
-            Me("投票数") = Convert.DBNull
-        End Sub
-
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 投票所MDataTable
         Inherits TypedTable(Of 投票所MRow)
-
-        Public ReadOnly Property 投票所コードColumn As DataColumn
-            Get
-                Return Me.Columns("投票所コード")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票所名称Column As DataColumn
-            Get
-                Return Me.Columns("投票所名称")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("投票所M")
@@ -1277,20 +676,8 @@ Partial Public Class DataSet1
             Me.PrimaryKey = New DataColumn() {Me.Columns("投票所コード")}
         End Sub
 
-        Public Function New投票所MRow() As 投票所MRow
-            Return CType(Me.NewRow(), 投票所MRow)
-        End Function
-
-        Public Overloads Sub Add投票所MRow(ByVal row As 投票所MRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add投票所MRow(ByVal 投票所コード As String, ByVal 投票所名称 As String) As 投票所MRow
+        Public Function Add投票所MRow(ByVal 投票所コード As String, ByVal 投票所名称 As String) As 投票所MRow
             Return Me.AddRowValues(New Object() {投票所コード, 投票所名称})
-        End Function
-
-        Public Function FindBy投票所コード(ByVal 投票所コード As String) As 投票所MRow
-            Return Me.FindRow(投票所コード)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
@@ -1323,65 +710,10 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is投票所名称Null() As Boolean
-            Return IsNull("投票所名称")
-        End Function
-
-        Public Sub Set投票所名称Null()
-            Me("投票所名称") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 投票券TDataTable
         Inherits TypedTable(Of 投票券TRow)
-
-        Public ReadOnly Property 投票券番号Column As DataColumn
-            Get
-                Return Me.Columns("投票券番号")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票数Column As DataColumn
-            Get
-                Return Me.Columns("投票数")
-            End Get
-        End Property
-
-        Public ReadOnly Property 発行回数Column As DataColumn
-            Get
-                Return Me.Columns("発行回数")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票券発行日時Column As DataColumn
-            Get
-                Return Me.Columns("投票券発行日時")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
-
-        Public ReadOnly Property 発券取消日時Column As DataColumn
-            Get
-                Return Me.Columns("発券取消日時")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("投票券T")
@@ -1395,22 +727,6 @@ Partial Public Class DataSet1
             Me.Columns.Add("発券取消日時", GetType(String))
             Me.PrimaryKey = New DataColumn() {Me.Columns("投票券番号")}
         End Sub
-
-        Public Function New投票券TRow() As 投票券TRow
-            Return CType(Me.NewRow(), 投票券TRow)
-        End Function
-
-        Public Overloads Sub Add投票券TRow(ByVal row As 投票券TRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add投票券TRow(ByVal 投票券番号 As String, ByVal 投票数 As Integer, ByVal 発行回数 As Integer, ByVal 投票券発行日時 As Date, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String, ByVal 発券取消日時 As String) As 投票券TRow
-            Return Me.AddRowValues(New Object() {投票券番号, 投票数, 発行回数, 投票券発行日時, 予備１, 予備２, 予備３, 発券取消日時})
-        End Function
-
-        Public Function FindBy投票券番号(ByVal 投票券番号 As String) As 投票券TRow
-            Return Me.FindRow(投票券番号)
-        End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
             Return New 投票券TRow(builder)
@@ -1496,113 +812,14 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is投票数Null() As Boolean
-            Return IsNull("投票数")
-        End Function
-
-        Public Sub Set投票数Null()
-            Me("投票数") = Convert.DBNull
-        End Sub
-
-        Public Function Is発行回数Null() As Boolean
-            Return IsNull("発行回数")
-        End Function
-
-        Public Sub Set発行回数Null()
-            Me("発行回数") = Convert.DBNull
-        End Sub
-
-        Public Function Is投票券発行日時Null() As Boolean
-            Return IsNull("投票券発行日時")
-        End Function
-
-        Public Sub Set投票券発行日時Null()
-            Me("投票券発行日時") = Convert.DBNull
-        End Sub
-
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
-
-        Public Function Is発券取消日時Null() As Boolean
-            Return IsNull("発券取消日時")
-        End Function
-
-        Public Sub Set発券取消日時Null()
-            Me("発券取消日時") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 投票TDataTable
         Inherits TypedTable(Of 投票TRow)
-
-        Public ReadOnly Property 選挙IDColumn As DataColumn
-            Get
-                Return Me.Columns("選挙ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票券番号Column As DataColumn
-            Get
-                Return Me.Columns("投票券番号")
-            End Get
-        End Property
-
-        Public ReadOnly Property 認証日時Column As DataColumn
-            Get
-                Return Me.Columns("認証日時")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票日時Column As DataColumn
-            Get
-                Return Me.Columns("投票日時")
-            End Get
-        End Property
-
-        Public ReadOnly Property インターネット投票フラグColumn As DataColumn
-            Get
-                Return Me.Columns("インターネット投票フラグ")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備１Column As DataColumn
-            Get
-                Return Me.Columns("予備１")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備２Column As DataColumn
-            Get
-                Return Me.Columns("予備２")
-            End Get
-        End Property
-
-        Public ReadOnly Property 予備３Column As DataColumn
-            Get
-                Return Me.Columns("予備３")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("投票T")
@@ -1616,22 +833,6 @@ Partial Public Class DataSet1
             Me.Columns.Add("予備３", GetType(String))
             Me.PrimaryKey = New DataColumn() {Me.Columns("選挙ID"), Me.Columns("投票券番号")}
         End Sub
-
-        Public Function New投票TRow() As 投票TRow
-            Return CType(Me.NewRow(), 投票TRow)
-        End Function
-
-        Public Overloads Sub Add投票TRow(ByVal row As 投票TRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add投票TRow(ByVal 選挙ID As String, ByVal 投票券番号 As String, ByVal 認証日時 As String, ByVal 投票日時 As Date, ByVal インターネット投票フラグ As Integer, ByVal 予備１ As String, ByVal 予備２ As String, ByVal 予備３ As String) As 投票TRow
-            Return Me.AddRowValues(New Object() {選挙ID, 投票券番号, 認証日時, 投票日時, インターネット投票フラグ, 予備１, 予備２, 予備３})
-        End Function
-
-        Public Function FindBy選挙ID投票券番号(ByVal 選挙ID As String, ByVal 投票券番号 As String) As 投票TRow
-            Return Me.FindRow(選挙ID, 投票券番号)
-        End Function
 
         Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
             Return New 投票TRow(builder)
@@ -1717,81 +918,18 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is認証日時Null() As Boolean
-            Return IsNull("認証日時")
-        End Function
-
-        Public Sub Set認証日時Null()
-            Me("認証日時") = Convert.DBNull
-        End Sub
-
         Public Function Is投票日時Null() As Boolean
             Return IsNull("投票日時")
         End Function
-
-        Public Sub Set投票日時Null()
-            Me("投票日時") = Convert.DBNull
-        End Sub
-
-        Public Function Isインターネット投票フラグNull() As Boolean
-            Return IsNull("インターネット投票フラグ")
-        End Function
-
-        Public Sub Setインターネット投票フラグNull()
-            Me("インターネット投票フラグ") = Convert.DBNull
-        End Sub
 
         Public Function Is予備１Null() As Boolean
             Return IsNull("予備１")
         End Function
 
-        Public Sub Set予備１Null()
-            Me("予備１") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備２Null() As Boolean
-            Return IsNull("予備２")
-        End Function
-
-        Public Sub Set予備２Null()
-            Me("予備２") = Convert.DBNull
-        End Sub
-
-        Public Function Is予備３Null() As Boolean
-            Return IsNull("予備３")
-        End Function
-
-        Public Sub Set予備３Null()
-            Me("予備３") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 集計結果報告書TDataTable
         Inherits TypedTable(Of 集計結果報告書TRow)
-
-        Public ReadOnly Property 選挙IDColumn As DataColumn
-            Get
-                Return Me.Columns("選挙ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者名称Column As DataColumn
-            Get
-                Return Me.Columns("候補者名称")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票数Column As DataColumn
-            Get
-                Return Me.Columns("投票数")
-            End Get
-        End Property
-
-        Public ReadOnly Property 候補者IDColumn As DataColumn
-            Get
-                Return Me.Columns("候補者ID")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("集計結果報告書T")
@@ -1801,15 +939,7 @@ Partial Public Class DataSet1
             Me.Columns.Add("候補者ID", GetType(String))
         End Sub
 
-        Public Function New集計結果報告書TRow() As 集計結果報告書TRow
-            Return CType(Me.NewRow(), 集計結果報告書TRow)
-        End Function
-
-        Public Overloads Sub Add集計結果報告書TRow(ByVal row As 集計結果報告書TRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add集計結果報告書TRow(ByVal 選挙ID As String, ByVal 候補者名称 As String, ByVal 投票数 As Integer, ByVal 候補者ID As String) As 集計結果報告書TRow
+        Public Function Add集計結果報告書TRow(ByVal 選挙ID As String, ByVal 候補者名称 As String, ByVal 投票数 As Integer, ByVal 候補者ID As String) As 集計結果報告書TRow
             Return Me.AddRowValues(New Object() {選挙ID, 候補者名称, 投票数, 候補者ID})
         End Function
 
@@ -1861,59 +991,10 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is選挙IDNull() As Boolean
-            Return IsNull("選挙ID")
-        End Function
-
-        Public Sub Set選挙IDNull()
-            Me("選挙ID") = Convert.DBNull
-        End Sub
-
-        Public Function Is候補者名称Null() As Boolean
-            Return IsNull("候補者名称")
-        End Function
-
-        Public Sub Set候補者名称Null()
-            Me("候補者名称") = Convert.DBNull
-        End Sub
-
-        Public Function Is投票数Null() As Boolean
-            Return IsNull("投票数")
-        End Function
-
-        Public Sub Set投票数Null()
-            Me("投票数") = Convert.DBNull
-        End Sub
-
-        Public Function Is候補者IDNull() As Boolean
-            Return IsNull("候補者ID")
-        End Function
-
-        Public Sub Set候補者IDNull()
-            Me("候補者ID") = Convert.DBNull
-        End Sub
     End Class
 
     Partial Public Class 集計結果日時TDataTable
         Inherits TypedTable(Of 集計結果日時TRow)
-
-        Public ReadOnly Property 選挙IDColumn As DataColumn
-            Get
-                Return Me.Columns("選挙ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property 日時Column As DataColumn
-            Get
-                Return Me.Columns("日時")
-            End Get
-        End Property
-
-        Public ReadOnly Property 投票数Column As DataColumn
-            Get
-                Return Me.Columns("投票数")
-            End Get
-        End Property
 
         Public Sub New()
             MyBase.New("集計結果日時T")
@@ -1922,15 +1003,7 @@ Partial Public Class DataSet1
             Me.Columns.Add("投票数", GetType(Integer))
         End Sub
 
-        Public Function New集計結果日時TRow() As 集計結果日時TRow
-            Return CType(Me.NewRow(), 集計結果日時TRow)
-        End Function
-
-        Public Overloads Sub Add集計結果日時TRow(ByVal row As 集計結果日時TRow)
-            Me.Rows.Add(row)
-        End Sub
-
-        Public Overloads Function Add集計結果日時TRow(ByVal 選挙ID As String, ByVal 日時 As String, ByVal 投票数 As Integer) As 集計結果日時TRow
+        Public Function Add集計結果日時TRow(ByVal 選挙ID As String, ByVal 日時 As String, ByVal 投票数 As Integer) As 集計結果日時TRow
             Return Me.AddRowValues(New Object() {選挙ID, 日時, 投票数})
         End Function
 
@@ -1973,28 +1046,5 @@ Partial Public Class DataSet1
             End Set
         End Property
 
-        Public Function Is選挙IDNull() As Boolean
-            Return IsNull("選挙ID")
-        End Function
-
-        Public Sub Set選挙IDNull()
-            Me("選挙ID") = Convert.DBNull
-        End Sub
-
-        Public Function Is日時Null() As Boolean
-            Return IsNull("日時")
-        End Function
-
-        Public Sub Set日時Null()
-            Me("日時") = Convert.DBNull
-        End Sub
-
-        Public Function Is投票数Null() As Boolean
-            Return IsNull("投票数")
-        End Function
-
-        Public Sub Set投票数Null()
-            Me("投票数") = Convert.DBNull
-        End Sub
     End Class
 End Class
