@@ -59,15 +59,6 @@ Public Class AggregatePagesTests
         Return saved.システムM.FindBy項目名(name).値
     End Function
 
-    Private Sub SetSys(name As String, value As String)
-        Using db As New MyDataBase
-            Dim ds As New DataSet1
-            db.FillシステムM(ds)
-            ds.システムM.FindBy項目名(name).値 = value
-            db.DeleteInsertシステムM(ds)
-        End Using
-    End Sub
-
     ' 会員ログイン→選挙一覧のボタン→候補者を選んで投票し、スタート画面に戻る（今日の原本ファイルが書かれる）。
     Private Sub Vote(member As String, koho As String)
         Dim c As New SiteClient()

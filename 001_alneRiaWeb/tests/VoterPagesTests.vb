@@ -50,15 +50,6 @@ Public Class VoterPagesTests
         Return saved.システムM.FindBy項目名(name).値
     End Function
 
-    Private Sub SetSys(name As String, value As String)
-        Using db As New MyDataBase
-            Dim ds As New DataSet1
-            db.FillシステムM(ds)
-            ds.システムM.FindBy項目名(name).値 = value
-            db.DeleteInsertシステムM(ds)
-        End Using
-    End Sub
-
     ' 正・副・バックアップに置かれた試験用投票者の投票ファイル
     Private Function VoteFiles() As List(Of String)
         Dim r = saved.選挙M(0)
