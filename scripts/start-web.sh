@@ -37,7 +37,7 @@ DONE_DIR="$(seed 集計済フォルダパス)" CODE="$(seed 選挙コード)"
 [ -z "$DONE_DIR" ] || (cd $SITE && mkdir -p "$DONE_DIR$CODE")
 
 if ! listening $FCGI; then
-    (closefds; cd $SITE && setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
+    (closefds; cd $SITE && exec setsid sh -c 'echo $$ > "$0"; exec fastcgi-mono-server4 "$@"' "$ROOT/$RUN/fastcgi.pid" \
         --applications=/:"$ROOT/$SITE" --socket=tcp:$FCGI --logfile="$ROOT/$RUN/fastcgi.log" --loglevels=Standard \
         > "$ROOT/$RUN/fastcgi.out" 2>&1 < /dev/null &)
     for i in $(seq 1 60); do listening $FCGI && break; sleep 0.5; done
