@@ -36,6 +36,11 @@ Public Class KohoList
             Session(MyConstant.SessionKey.選挙ID) = Request.QueryString.Get(MyConstant.QueryStringKey.選挙ID)
         End If
         Dim senkyoId As String = Session(MyConstant.SessionKey.選挙ID) & ""
+        ' 選挙一覧を経ない（1件の選挙）ときも、SenkyoList.btnClick_Click と同じく選挙を引き渡し、原本ファイルを保存させる。
+        If senkyoId <> "" Then
+            MyProperty.mSenkyoID = senkyoId
+            MyProperty.KanriFlg = False
+        End If
         Dim seitoKey As String = Request.QueryString.Get(MyConstant.QueryStringKey.政党検索キー) & ""
         Dim nameKey As String = Request.QueryString.Get(MyConstant.QueryStringKey.名前検索キー) & ""
         Dim kohoId As String = Request.QueryString.Get(MyConstant.QueryStringKey.候補者ID) & ""

@@ -146,6 +146,25 @@ Public Class AggregatePagesTests
     End Sub
 
     <Fact>
+    Public Sub OneElection_VoteWithoutTheListsButton_StartPageSavesOriginalInEachRoot_AndItIsCounted()
+        Dim c = Counter()
+        ' With one election SenkyoList forwards by itself (its onload) to the candidate list: no button post.
+        Dim v As New SiteClient()
+        v.Open("Login2.aspx")
+        v.Submit("TxtId", members(0), "TxtPassword", Pass, "BtnLogin", "ログイン")
+        Assert.Contains("location.replace(&quot;KohoList.aspx?senkyoId=" & senkyo & "&quot;)", v.Html)
+        v.Open("KohoList.aspx?senkyoId=" & senkyo)
+        v.Open("KohoList.aspx?kohoId=002")
+        v.Open("Default.aspx")
+        For Each d In folders.Take(3)
+            Assert.Contains(",002,佐藤 花子,", File.ReadAllText(Path.Combine(d, Date.Now.ToString("yyyyMMdd"), MyConstant.Txt原本 & ".txt")))
+        Next
+        c.Submit("__EVENTTARGET", "btnRep1")
+        Assert.EndsWith("/Aggregate/ReportKoho.aspx", c.Url)
+        Assert.Contains("1|佐藤 花子|1", Report("ReportKoho.aspx")(saved.選挙M(0).選挙名称))
+    End Sub
+
+    <Fact>
     Public Sub G3_TallyByCandidate_RankedWithTiesOrInFilingOrder_OneSheetPerElection_RecordedAndAskedAgain()
         Using db As New MyDataBase
             Dim ds As New DataSet1
