@@ -86,9 +86,14 @@ Public Class MyPosPrinter
         'デバイスのセットアップ
         FrmMain.P_PosPrinter.Open()
         ' Open, Claim, then DeviceEnabled is the required order. Claim waits up to 1000 ms for
-        ' exclusive access and throws if it is not granted.
-        FrmMain.P_PosPrinter.Claim(1000)
-        FrmMain.P_PosPrinter.DeviceEnabled = True
+        ' exclusive access and throws if it is not granted; the opened device is then closed.
+        Try
+            FrmMain.P_PosPrinter.Claim(1000)
+            FrmMain.P_PosPrinter.DeviceEnabled = True
+        Catch
+            FrmMain.P_PosPrinter.Close()
+            Throw
+        End Try
 
     End Sub
 

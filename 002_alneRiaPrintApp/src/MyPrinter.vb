@@ -24,6 +24,8 @@ Public Class MyPrinter
         bcSize = System.Configuration.ConfigurationManager.AppSettings("BARCODE_PRINT_SIZE_NORMAL")
     End Sub
     Public Sub Dispose() Implements IDisposable.Dispose
+        printFont.Dispose()
+        titleFont.Dispose()
     End Sub
 
 

@@ -23,10 +23,12 @@ Public Class PrinterSelect
 
         ' Only devices that POS for .NET reports as PosPrinter are listed, all in the POS group.
         Dim posPrinters = pos.GetDevices("PosPrinter").OfType(Of DeviceInfo)
-        ' The first logical name becomes the item text and any others become subitems.
-        Dim items1 As ListViewItem() = posPrinters.Select(Function(d) New ListViewItem(d.LogicalNames)).ToArray()
+        ' The first logical name becomes the item text and key (SelectedName), and any others
+        ' become subitems.
+        Dim items1 As ListViewItem() = posPrinters.Select(Function(d) New ListViewItem(d.LogicalNames) With {.Name = d.LogicalNames.FirstOrDefault()}).ToArray()
 
         gp.Items.AddRange(items1)
+        ListView1.Items.AddRange(items1)
 
 
     End Sub

@@ -220,6 +220,17 @@ Public Class FrmMainTests
         End If
     End Sub
 
+    <Fact>
+    Public Sub P5_PrinterSelect_ListsThePosPrinterAndGivesItsLogicalName()
+        Using dialog As New PrinterSelect
+            dialog.Show()
+            Dim list = CType(dialog.Controls.Find("ListView1", True).Single(), ListView)
+            Assert.Equal({"PosStandIn"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            list.Items(0).Selected = True
+            Assert.Equal("PosStandIn", dialog.SelectedName)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData("1", "1", "現在受付できません。")>
     <InlineData("2", "", "新規発行の場合は、投票数を入力してください。")>
