@@ -19,8 +19,7 @@ Public Class CheckTohyoInfo : Inherits Page
     ''' <remarks></remarks>
     Private Sub CheckTohyoInfo_Init(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Init
 
-        ' The logger is kept in MyProperty and created only on first use, then shared by later
-        ' pages.
+        ' The logger is kept in MyProperty for the current request and created on its first use.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If

@@ -26,8 +26,8 @@ Public Class Cleanup
     ''' <remarks></remarks>
     Private Sub Cleanup_Init(sender As Object, e As System.EventArgs) Handles Me.Init
 
-        ' The logger is held in MyProperty and shared. The first page to initialize creates it,
-        ' and later pages reuse it, resetting only the code and the form name.
+        ' The logger is held in MyProperty for the current request, which creates it on first use;
+        ' only the code and the form name are reset here.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If

@@ -14,8 +14,7 @@ Public Class _Default : Inherits System.Web.UI.Page
     Private Sub _Default_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         ' Set SysCode before SetCode so every log entry from this page carries this system code.
         MyProperty.SysCode = enumSysCode.e開票用処理サーバＤＢ
-        ' Only the first page to run creates the shared logger. Later pages reuse the one kept in
-        ' MyProperty.
+        ' Each request creates its logger once and keeps it in MyProperty.
         If MyProperty.MyLogger Is Nothing Then MyProperty.MyLogger = My.Application.Logger
         logger = MyProperty.MyLogger
         logger.SetCode(MyProperty.SysCode.ToString)

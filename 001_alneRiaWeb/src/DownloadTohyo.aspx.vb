@@ -120,7 +120,7 @@ Public Class DownloadTohyo
         ' The filename* form carries the Japanese characters in the name. The name is built from
         ' the election code, polling-place code, table name and a fresh timestamp, so its stamp
         ' can differ from the temp file's.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(strFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(strFileName))
         Response.ContentType = "application/msexcel"
         'テンポラリEXCELファイル出力
         Response.WriteFile(filePath)

@@ -119,7 +119,7 @@ Public Class DownloadTohyoKen
         ' Unlike the temp file, the download name uses a 12-digit yyyyMMddHHmm stamp, so two
         ' downloads in the same minute get the same name. filename* carries the Japanese
         ' characters.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(strFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(strFileName))
         Response.ContentType = "application/msexcel"
         'テンポラリEXCELファイル出力
         Response.WriteFile(filePath)

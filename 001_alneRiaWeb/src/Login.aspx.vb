@@ -26,8 +26,8 @@ Public Partial Class Login
         '選挙コード設定(仮)
         MyProperty.SysCode = 43
 
-        ' The logger is shared through MyProperty. It is created only when no earlier page has set
-        ' it.
+        ' The logger is kept in MyProperty for the current request. It is created only when the
+        ' request has none yet.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If

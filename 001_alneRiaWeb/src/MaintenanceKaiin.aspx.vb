@@ -27,8 +27,8 @@ Partial Public Class MaintenanceKaiin
     ''' <remarks></remarks>
     Private Sub MaintenanceKaiin_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
 
-        ' The first page that finds the shared logger unset assigns the application logger to it.
-        ' Later pages reuse that logger.
+        ' When the current request has no logger in MyProperty, the application logger is
+        ' assigned to it.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If
@@ -157,7 +157,7 @@ Partial Public Class MaintenanceKaiin
         Dim strDownloadFileName As String = MyProperty.システムＭ.選挙コード + MyProperty.システムＭ.投票所コード + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmm") + ".xls"
         ' The name holds full-width characters, so it is URL-encoded and sent in the filename*
         ' form with UTF-8 named as its charset.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(strDownloadFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(strDownloadFileName))
 
         Response.ContentType = "application/msexcel"
         Response.WriteFile(filePath)

@@ -15,8 +15,8 @@ Public Class MaintenanceSystem
     ''' <remarks></remarks>
     Private Sub MaintenanceSystem_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
 
-        ' The logger is shared through MyProperty and is taken from the application logger only
-        ' when no page has set it yet.
+        ' The logger is kept in MyProperty for the current request and is taken from the
+        ' application logger only when the request has none yet.
         If (MyProperty.MyLogger Is Nothing) Then
             MyProperty.MyLogger = My.Application.Logger
         End If
@@ -113,7 +113,7 @@ Public Class MaintenanceSystem
         Dim fileName As String = MyProperty.システムＭ.選挙コード & MyProperty.システムＭ.投票所コード & CON_EXCEL_NAME & DateTime.Now.ToString("yyyyMMddHHmm") & ".xls"
         ' filename*=utf-8'' with URL encoding lets the Japanese sheet name survive in the saved
         ' file name.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(fileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(fileName))
         Response.ContentType = "application/msexcel"
 
         Response.WriteFile(filePath)

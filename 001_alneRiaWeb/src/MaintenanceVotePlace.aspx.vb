@@ -30,7 +30,7 @@ Public Class MaintenanceVotePlace
         encodedExcelFileName = システムＭ.選挙コード & "ALL" & CON_EXCEL_NAME & Date.Now.ToString("yyyyMMddHHmm") & ".xls"
         ' filename* carries the UTF-8 percent-encoded name so the Japanese file name survives the
         ' header.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(encodedExcelFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(encodedExcelFileName))
         Response.ContentType = "application/msexcel"
         Response.WriteFile(filePath)
         ' Ends the request so no page markup is appended after the workbook bytes.

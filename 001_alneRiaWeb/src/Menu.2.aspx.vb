@@ -10,8 +10,7 @@ Partial Public Class Menu1
     Private Sub Menu1_Init(sender As Object, e As EventArgs) Handles Me.Init
         Me.Page.Header.Title = MyProperty.システムＭ.選挙コード名称 & "【開票画面】"
 
-        ' MyLogger is Shared, so the first request creates the logger and every later request
-        ' reuses it.
+        ' MyLogger is kept per request, so each request creates its own logger.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If
@@ -36,7 +35,7 @@ Partial Public Class Menu1
             ' runs.
             Response.Redirect("Login.aspx")
         Else
-            ' mUserID is Shared, so it holds the ID of whichever session passed this check last.
+            ' mUserID is kept per request, so it holds this session's ID.
             MyProperty.mUserID = authId
         End If
 

@@ -13,8 +13,8 @@ Public Class Menu
 
     Private Sub Menu_Init(sender As Object, e As System.EventArgs) Handles Me.Init
 
-        ' Reuses the logger held in MyProperty, setting it from My.Application.Logger only when
-        ' none is held yet.
+        ' Reuses the logger held in MyProperty for this request, setting it from
+        ' My.Application.Logger only when none is held yet.
         If MyProperty.MyLogger Is Nothing Then
             MyProperty.MyLogger = My.Application.Logger
         End If

@@ -101,14 +101,14 @@ Public Class MyExcel
                 ' and shows the rank.
                 If order = 2 Then
 
-                    rowDs = From r In ds.集計結果報告書T Where r.選挙ID = loc選挙ID And r.候補者名称 IsNot "白票" Order By r.候補者ID
+                    rowDs = From r In ds.集計結果報告書T Where r.選挙ID = loc選挙ID And r.候補者名称 <> "白票" Order By r.候補者ID
                 Else
 
-                    rowDs = From r In ds.集計結果報告書T Where r.選挙ID = loc選挙ID And r.候補者名称 IsNot "白票" Order By r.投票数 Descending, r.候補者ID
+                    rowDs = From r In ds.集計結果報告書T Where r.選挙ID = loc選挙ID And r.候補者名称 <> "白票" Order By r.投票数 Descending, r.候補者ID
 
                 End If
                 Dim soutohyosuu As Decimal = 0
-                Dim rowIdx2 As Integer = 0
+                Dim rowIdx2 As Integer = rowIdx
                 Dim rowCount As Integer = 0
                 Dim hyosuu As Integer = 0
                 For Each rHS As 集計結果報告書TRow In rowDs
@@ -224,7 +224,7 @@ Public Class MyExcel
                 Dim rowDs = From r In ds.集計結果日時T Where r.選挙ID = rEN.選挙ID.TrimEnd() Order By r.日時
 
                 Dim soutohyosuu As Decimal = 0
-                Dim rowIdx2 As Integer = 0
+                Dim rowIdx2 As Integer = rowIdx
                 Dim rowCount As Integer = 0
                 For Each rHS As 集計結果日時TRow In rowDs
                     rowIdx2 = rowIdx + rowCount
@@ -288,7 +288,7 @@ Public Class MyExcel
             ' the highest column written below (3 here) so that formatting and borders cover every
             ' value.
             Dim colCnt As Integer = 3
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As システムMRow In ds.システムM
                 idx = rowIdx + i
@@ -321,7 +321,7 @@ Public Class MyExcel
             Dim rowIdx As Integer = dataRow.Height
             ' Columns 0 to 8 are written, so the range ends at 8.
             Dim colCnt As Integer = 8
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 選挙MRow In ds.選挙M
                 idx = rowIdx + i
@@ -358,7 +358,7 @@ Public Class MyExcel
             Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
             Dim rowIdx As Integer = dataRow.Height
             Dim colCnt As Integer = 8
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 政党MRow In ds.政党M
                 idx = rowIdx + i
@@ -395,7 +395,7 @@ Public Class MyExcel
             Dim rowIdx As Integer = dataRow.Height
             ' Columns 0 to 14 are written, so the range ends at 14.
             Dim colCnt As Integer = 14
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
 
             For Each r As 候補者MRow In ds.候補者M
@@ -438,7 +438,7 @@ Public Class MyExcel
             Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
             Dim rowIdx As Integer = dataRow.Height
             Dim colCnt As Integer = 7
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 投票券TRow In ds.投票券T
                 idx = rowIdx + i
@@ -472,7 +472,7 @@ Public Class MyExcel
             Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
             Dim rowIdx As Integer = dataRow.Height
             Dim colCnt As Integer = 5
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 会員MRow In ds.会員M
                 idx = rowIdx + i
@@ -505,7 +505,7 @@ Public Class MyExcel
             Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
             Dim rowIdx As Integer = dataRow.Height
             Dim colCnt As Integer = 1
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 投票所MRow In ds.投票所M
                 idx = rowIdx + i
@@ -533,7 +533,7 @@ Public Class MyExcel
             Dim dataRow As Size = .GetVarNamePos("**データ行", 0)  'EXCEL値取得
             Dim rowIdx As Integer = dataRow.Height
             Dim colCnt As Integer = 7
-            Dim idx As Integer = 0
+            Dim idx As Integer = rowIdx
             Dim i As Integer = 0
             For Each r As 投票TRow In ds.投票T
                 idx = rowIdx + i

@@ -107,9 +107,13 @@ Public Class MyLog
         sb.Append(message.Replace(Environment.NewLine, " "))
         sb.Append(ControlChars.Tab)
 
+        'ロックして書き込み（エラーログと同じファイル）
+        Dim application As HttpApplicationState = HttpContext.Current?.Application
+        If application IsNot Nothing Then application.Lock()
         Using w As New StreamWriter(path, True)
             w.WriteLine(sb.ToString())
         End Using
+        If application IsNot Nothing Then application.UnLock()
     End Sub
 
 End Class

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Every member is Shared, so each value exists once per application and is seen by all sessions
-''' and requests.
+''' and requests; only MyLogger and mUserID are kept per request, in its HttpContext.
 ''' </summary>
 Public Class MyProperty
     Public Shared Property LOGフォルダパス As String
@@ -13,11 +13,25 @@ Public Class MyProperty
         End Get
     End Property
     Public Shared Property MyLogger As Logger
+        Get
+            Return CType(HttpContext.Current.Items("MyLogger"), Logger)
+        End Get
+        Set(value As Logger)
+            HttpContext.Current.Items("MyLogger") = value
+        End Set
+    End Property
     ''' <summary>
     ''' 40 is MyEnum.システムコード.WEB投票, and the menu passes it to the logger as text.
     ''' </summary>
     Public Shared Property SysCode As Integer = 40
-    Public Shared Property mUserID As String = Nothing
+    Public Shared Property mUserID As String
+        Get
+            Return CStr(HttpContext.Current.Items("mUserID"))
+        End Get
+        Set(value As String)
+            HttpContext.Current.Items("mUserID") = value
+        End Set
+    End Property
     Public Shared Property mSenkyoID As String = ""
     ''' <summary>
     ''' The admin menu sets this to True on first display, and nothing here resets it.

@@ -116,7 +116,7 @@ Public Class ReportHourly
 
         mFileName = mFileName + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmm") + ".xls"
 
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(mFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(mFileName))
         Response.ContentType = "application/msexcel"
 
         Response.WriteFile(filePath)

@@ -35,13 +35,14 @@ Public Class ReportKoho
             Response.Redirect("Login.aspx")
         Else
             MyProperty.mUserID = id
-            maxValue = CStr(GetFileCount())
         End If
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         logProcessForm = "【" & Title & "】画面"
         If Chk_O1.Checked = False AndAlso Chk_O2.Checked = False Then Chk_O1.Checked = True
+        ' Read in Load, after the posted value of ChkAll has been loaded.
+        maxValue = CStr(GetFileCount())
 
         If Not IsPostBack Then
             logger.Log("操作", logProcessForm & "　表示", "", "")
@@ -120,7 +121,7 @@ Public Class ReportKoho
         Dim excelDLName As String = MyProperty.システムＭ.選挙コード
         If ChkAll.Checked = False Then excelDLName += MyProperty.システムＭ.投票所コード
         excelDLName += CON_EXCEL_NAME & DateTime.Now.ToString("yyyyMMddHHmm") & ".xls"
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Server.UrlEncode(excelDLName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(excelDLName))
         Response.ContentType = "application/msexcel"
         Response.WriteFile(filePath)
         Response.End()

@@ -11,7 +11,7 @@ Public Class XlsDownloadPage
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Response.Clear()
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" + Server.UrlEncode(FileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" + Uri.EscapeDataString(FileName))
         Response.ContentType = "application/msexcel"
         Response.WriteFile(FilePath)
         ' Ending here keeps page markup out of the downloaded file.

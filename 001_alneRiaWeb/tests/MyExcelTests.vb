@@ -44,4 +44,32 @@ Public Class MyExcelTests
         End Try
     End Sub
 
+    ''' <summary>候補者別の集計：白票の行の名称がリテラルとは別の文字列（データから読んだ値）でも、候補者に並ばず白票として一度だけ数える。</summary>
+    <Fact>
+    Public Sub 集計結果報告書の白票は別の文字列でも一度だけ数える()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "alneRiaExcel" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        MyProperty.TEMPフォルダパス = dir & Path.DirectorySeparatorChar
+        Try
+            Dim ds As New DataSet1
+            ds.選挙M.Add選挙MRow("01", "テスト選挙", 1, 1, 1, 1, "", "", "")
+            ds.集計結果報告書T.Add集計結果報告書TRow("01", "候補 一", 2, "001")
+            ds.集計結果報告書T.Add集計結果報告書TRow("01", New String(MyConstant.白票名称.ToCharArray()), 1, MyConstant.白票ID)
+            Dim saved As String = Path.Combine(dir, "集計結果報告書.xls.bak")
+            Dim template As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "Template", "集計結果報告書.xls")
+            Using excel As New MyExcel
+                excel.Output集計結果報告書(saved, template, ds, True, 1)
+            End Using
+
+            Using fs As FileStream = File.OpenRead(saved)
+                Dim sh = New HSSFWorkbook(fs).GetSheet("テスト選挙")
+                Dim rows = Enumerable.Range(0, sh.LastRowNum + 1).Select(Function(n) sh.GetRow(n)).Where(Function(row) row IsNot Nothing) _
+                    .Select(Function(row) String.Join("|", row.Cells.Select(Function(x) x.ToString())))
+                Assert.Equal({"1|候補 一|2", "|白票|1", "|合計|3"}, rows.Skip(7))
+            End Using
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
 End Class

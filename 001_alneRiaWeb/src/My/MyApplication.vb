@@ -2,15 +2,16 @@ Namespace My
 
     ''' <summary>
     ''' My.Application for a web project: MyType Web gives My.Request but no My.Application. One
-    ''' instance serves the whole application, so its Logger is made once.
+    ''' instance a request, kept in its HttpContext as VB's My keeps it in a web application, so
+    ''' each request logs through a Logger of its own.
     ''' </summary>
     <HideModuleName()>
     Friend Module MyApplicationProperty
-        Private ReadOnly _Application As New MyApplication
-
         Friend ReadOnly Property Application As MyApplication
             Get
-                Return _Application
+                Dim items As IDictionary = HttpContext.Current.Items
+                If items("My.Application") Is Nothing Then items("My.Application") = New MyApplication
+                Return CType(items("My.Application"), MyApplication)
             End Get
         End Property
     End Module
