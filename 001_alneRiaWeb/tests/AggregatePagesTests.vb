@@ -80,7 +80,7 @@ Public Class AggregatePagesTests
     End Function
 
     ' ダウンロードしたブックのシートごとの行（セルを "|" で繋ぐ）
-    Private Shared Function Book(bytes As Byte()) As Dictionary(Of String, String())
+    Friend Shared Function Book(bytes As Byte()) As Dictionary(Of String, String())
         Dim wb As New HSSFWorkbook(New MemoryStream(bytes))
         Dim ret As New Dictionary(Of String, String())
         For i = 0 To wb.NumberOfSheets - 1

@@ -60,13 +60,7 @@ Public Class MyExcelTests
             Using excel As New MyExcel
                 excel.Output集計結果報告書(saved, template, ds, True, 1)
             End Using
-
-            Using fs As FileStream = File.OpenRead(saved)
-                Dim sh = New HSSFWorkbook(fs).GetSheet("テスト選挙")
-                Dim rows = Enumerable.Range(0, sh.LastRowNum + 1).Select(Function(n) sh.GetRow(n)).Where(Function(row) row IsNot Nothing) _
-                    .Select(Function(row) String.Join("|", row.Cells.Select(Function(x) x.ToString())))
-                Assert.Equal({"1|候補 一|2", "|白票|1", "|合計|3"}, rows.Skip(7))
-            End Using
+            Assert.Equal({"1|候補 一|2", "|白票|1", "|合計|3"}, AggregatePagesTests.Book(File.ReadAllBytes(saved))("テスト選挙").Skip(7))
         Finally
             Directory.Delete(dir, True)
         End Try
