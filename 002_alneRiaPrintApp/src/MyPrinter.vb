@@ -39,9 +39,9 @@ Public Class MyPrinter
     ''' </summary>
     Public Sub PrintTicket(ByVal type As Integer, ByVal seq As String, ByVal 投票所コード As String, ByVal voteCnt As Integer, ByVal printCnt As Integer, ByVal timestamp As DateTime)
         Select Case type
-            Case 0
+            Case PrintType.Type兵庫県加東市
                 Me.PrintTicket(seq, 投票所コード, voteCnt, printCnt, timestamp)
-            Case 1
+            Case PrintType.Type地方公共団体情報システム機構
                 Me.PrintTicket_2(seq, 投票所コード, voteCnt, printCnt, timestamp)
         End Select
     End Sub
@@ -49,7 +49,7 @@ Public Class MyPrinter
     Public Sub PrintTicket(ByVal seq As String, ByVal 投票所コード As String, ByVal voteCnt As Integer, ByVal printCnt As Integer, ByVal timestamp As DateTime)
 
         Dim qrValues As String() = QrValue.BuildQrData(seq, 投票所コード)
-        Dim qrToInt As String = qrValues(0)
+        Dim qrData As String = qrValues(0)
         Dim qrShow As String = qrValues(1)
 
         Dim strprint As New System.Text.StringBuilder
@@ -59,7 +59,7 @@ Public Class MyPrinter
         strprint.Append(Environment.NewLine)
         ' The "qr:" prefix marks the line that the page handler draws as a QR code instead of
         ' text.
-        strprint.Append("qr:" & qrToInt)
+        strprint.Append("qr:" & qrData)
         strprint.Append(Environment.NewLine)
         strprint.Append(qrShow)
         strprint.Append(Environment.NewLine)
