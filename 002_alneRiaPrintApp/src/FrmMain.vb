@@ -253,13 +253,13 @@ Public Class FrmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub 新規発行()
-        Dim strＴicketNo As String = Nothing
+        Dim strTicketNo As String = Nothing
         Dim 発行日時 As DateTime = DateTime.Now
 
         Using myDB As New MyDataBase
             ' The ticket number comes from the database before printing, so a print failure after
             ' this line still leaves the ticket issued.
-            strＴicketNo = myDB.投票券新規発行(TxtVoteCnt.Text)
+            strTicketNo = myDB.投票券新規発行(TxtVoteCnt.Text)
         End Using
 
         If isReadyPosDevice Then
@@ -267,7 +267,7 @@ Public Class FrmMain
                 '印刷
                 posDevice.PrintTicket( _
                     MyProperty.システムＭ.印刷レイアウト _
-                    , strＴicketNo _
+                    , strTicketNo _
                     , MyProperty.システムＭ.投票所コード _
                     , TxtVoteCnt.Text _
                     , 1 _
@@ -279,7 +279,7 @@ Public Class FrmMain
                 '印刷
                 ticketPrinter.PrintTicket( _
                     MyProperty.システムＭ.印刷レイアウト _
-                    , strＴicketNo _
+                    , strTicketNo _
                     , MyProperty.システムＭ.投票所コード _
                     , TxtVoteCnt.Text _
                     , 1 _
@@ -289,7 +289,7 @@ Public Class FrmMain
             End Using
 
         End If
-        AddTextBoxMessage(String.Format("投票券番号 {0} を新規発行しました。", strＴicketNo))
+        AddTextBoxMessage(String.Format("投票券番号 {0} を新規発行しました。", strTicketNo))
 
     End Sub
 
@@ -298,12 +298,12 @@ Public Class FrmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub 再発行()
-        Dim strＴicketNo As String = Nothing
+        Dim strTicketNo As String = Nothing
         Dim 発行日時 As DateTime = DateTime.Now
 
         Using ds As New DataSet1
             'パラメータ妥当性チェック
-            If Not Check投票券番号(ds, TxtRePrintBango.Text.Replace(" ", ""), strＴicketNo) Then
+            If Not Check投票券番号(ds, TxtRePrintBango.Text.Replace(" ", ""), strTicketNo) Then
                 '再発行不可のため、終了
                 Exit Sub
             End If
@@ -317,7 +317,7 @@ Public Class FrmMain
                     '印刷
                     posDevice.PrintTicket( _
                             MyProperty.システムＭ.印刷レイアウト _
-                            , strＴicketNo _
+                            , strTicketNo _
                             , r.予備１ _
                             , r.投票数 _
                             , r.発行回数 + 1 _
@@ -330,7 +330,7 @@ Public Class FrmMain
                     '印刷
                     ticketPrinter.PrintTicket( _
                             MyProperty.システムＭ.印刷レイアウト _
-                            , strＴicketNo _
+                            , strTicketNo _
                             , r.予備１ _
                             , r.投票数 _
                             , r.発行回数 + 1 _
@@ -347,12 +347,12 @@ Public Class FrmMain
                 myDB.Update投票券Tby投票券番号 _
                         (発行日時 _
                         , ds.投票券T(0).発行回数 + 1 _
-                        , strＴicketNo)
+                        , strTicketNo)
             End Using
         End Using
 
         '成功メッセージ
-        AddTextBoxMessage(String.Format("投票券番号 {0} を再発行しました。", strＴicketNo))
+        AddTextBoxMessage(String.Format("投票券番号 {0} を再発行しました。", strTicketNo))
     End Sub
 
     ''' <summary>
@@ -360,11 +360,11 @@ Public Class FrmMain
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub キャンセル()
-        Dim strＴicketNo As String = Nothing
+        Dim strTicketNo As String = Nothing
 
         Using ds As New DataSet1
             'パラメータ妥当性チェック
-            If Not Check投票券番号(ds, TxtCancelBango.Text.Replace(" ", ""), strＴicketNo) Then
+            If Not Check投票券番号(ds, TxtCancelBango.Text.Replace(" ", ""), strTicketNo) Then
                 '発券取消不可のため、終了
                 Exit Sub
             End If
@@ -372,13 +372,13 @@ Public Class FrmMain
 
         '発券取消
         Using myDB As New MyDataBase
-            ' Only strＴicketNo is used here. The dataset is already disposed, and the delete is
+            ' Only strTicketNo is used here. The dataset is already disposed, and the delete is
             ' keyed by the 7-digit sequence alone.
-            myDB.Delete投票券Tby投票券番号(strＴicketNo)
+            myDB.Delete投票券Tby投票券番号(strTicketNo)
         End Using
 
         '成功メッセージ
-        AddTextBoxMessage(String.Format("投票券番号 {0} を発券取消しました。", strＴicketNo))
+        AddTextBoxMessage(String.Format("投票券番号 {0} を発券取消しました。", strTicketNo))
 
     End Sub
 
