@@ -67,9 +67,7 @@ Public Partial Class MyDataBase
     Public Function Get投票券TMax投票券番号() As String
         ' MAX on a text column compares as text. Numbers stay zero-padded to seven digits so text
         ' order matches numeric order. Get共通 returns Nothing when the table is empty.
-        Dim ret As String = Get共通("SELECT MAX(投票券番号) FROM 投票券T")
-
-        Return ret
+        Return Get共通("SELECT MAX(投票券番号) FROM 投票券T")
     End Function
 
     ''' <summary>
@@ -79,9 +77,7 @@ Public Partial Class MyDataBase
     Public Function Get投票券T発行枚数() As String
         ' Rows whose 発券取消日時 is NULL fall into neither this count nor the cancelled count, so a
         ' live ticket must carry an empty string there.
-        Dim ret As String = Get共通("SELECT COUNT(投票券番号) FROM 投票券T WHERE 発券取消日時=''")
-
-        Return ret
+        Return Get共通("SELECT COUNT(投票券番号) FROM 投票券T WHERE 発券取消日時=''")
     End Function
 
     ''' <summary>
@@ -90,9 +86,7 @@ Public Partial Class MyDataBase
     ''' <returns>発券取消枚数</returns>
     Public Function Get投票券T発券取消枚数() As String
         ' Any non-empty 発券取消日時 counts as cancelled, whatever text it holds.
-        Dim ret As String = Get共通("SELECT COUNT(投票券番号) FROM 投票券T WHERE 発券取消日時<>''")
-
-        Return ret
+        Return Get共通("SELECT COUNT(投票券番号) FROM 投票券T WHERE 発券取消日時<>''")
     End Function
 
 #End Region
@@ -179,14 +173,14 @@ Public Partial Class MyDataBase
         ' Used when MAX returns NULL, so the first ticket on an empty table is 0000001.
         Dim max As String = "0000001"
 
-        Using reader As IDbConnection = GetConnection()
-            reader.Open()
+        Using connection As IDbConnection = GetConnection()
+            connection.Open()
 
             ' The MAX read and the INSERT share one transaction. If anything throws before Commit,
             ' disposing the transaction rolls the insert back and no number is returned.
-            Using trans As IDbTransaction = reader.BeginTransaction()
+            Using trans As IDbTransaction = connection.BeginTransaction()
 
-                Using cmd As IDbCommand = reader.CreateCommand()
+                Using cmd As IDbCommand = connection.CreateCommand()
 
                     cmd.CommandText = "SELECT MAX(投票券番号) FROM 投票券T"
                     cmd.Transaction = trans
@@ -206,7 +200,7 @@ Public Partial Class MyDataBase
                 ' column order.
                 Dim insert_command As String = "INSERT INTO 投票券T VALUES(@a, @b, @c, @d, @e, @f, @g, @h)"
 
-                Using cmd As IDbCommand = reader.CreateCommand()
+                Using cmd As IDbCommand = connection.CreateCommand()
 
                     With cmd
 
