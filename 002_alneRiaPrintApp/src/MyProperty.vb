@@ -86,7 +86,7 @@ Public Class MyProperty
 
                     ' A missing item, non-numeric text or a value outside 0–255 (e.g. "300")
                     ' throws and yields 0.
-                    Return CType(If(Not String.IsNullOrEmpty(値), CType(値, Byte), 0), Byte)
+                    Return If(Not String.IsNullOrEmpty(値), CType(値, Byte), 0)
                 Catch ex As Exception
                     'エラーの場合は、0に設定
                     Return 0
