@@ -135,7 +135,7 @@ Public Class FrmMainTests
 #End Region
 
     <Fact>
-    Public Sub P1_Start_ShowsIssuedAndCancelledCounts()
+    Public Sub Start_ShowsIssuedAndCancelledCounts()
         Dim issued = Query("SELECT COUNT(*) FROM 投票券T WHERE 発券取消日時=''")
         Dim cancelled = Query("SELECT COUNT(*) FROM 投票券T WHERE 発券取消日時<>''")
         Open()
@@ -145,7 +145,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub P1_Start_UnknownPosDevice_WarnsAndPrintsOnDefaultPrinter()
+    Public Sub Start_UnknownPosDevice_WarnsAndPrintsOnDefaultPrinter()
         Open("NoSuchPrinter")
         Const Warning As String = "POSプリンタを検知できませんでした。デフォルトプリンタに出力します。"
         Assert.Equal(Warning & Environment.NewLine & "(" & Warning & ")", Messages.Single())
@@ -155,7 +155,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub P2_NewTicket_AddsRowPrintsAndCounts()
+    Public Sub NewTicket_AddsRowPrintsAndCounts()
         Open()
         Dim issued = Query("SELECT COUNT(*) FROM 投票券T WHERE 発券取消日時=''")
         Dim expected = (MaxSeq() + 1).ToString("d7")
@@ -171,7 +171,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub P3_Reissue_PrintsAgainAndCountsUp()
+    Public Sub Reissue_PrintsAgainAndCountsUp()
         Open()
         Dim seq = Issue("2")
         Run("RdoRePrint", "TxtRePrintBango", FullNumber(seq))
@@ -182,7 +182,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub P4_Cancel_StampsTheRowAndCounts()
+    Public Sub Cancel_StampsTheRowAndCounts()
         Open()
         Dim seq = Issue()
         Dim cancelled = CInt(Query("SELECT COUNT(*) FROM 投票券T WHERE 発券取消日時<>''"))
@@ -198,7 +198,7 @@ Public Class FrmMainTests
     <InlineData(1, False)>
     <InlineData(0, True)>
     <InlineData(1, True)>
-    Public Sub P5_BothLayouts_OnNormalAndPosPrinter(layout As Integer, pos As Boolean)
+    Public Sub BothLayouts_OnNormalAndPosPrinter(layout As Integer, pos As Boolean)
         SetSystem("印刷レイアウト", layout.ToString())
         Open(If(pos, "PosStandIn", ""))
         Dim seq = Issue("4")
@@ -221,7 +221,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub P5_PrinterSelect_ListsThePosPrinterAndGivesItsLogicalName()
+    Public Sub PrinterSelect_ListsThePosPrinterAndGivesItsLogicalName()
         Using dialog As New PrinterSelect
             dialog.Show()
             Dim list = CType(dialog.Controls.Find("ListView1", True).Single(), ListView)
@@ -236,7 +236,7 @@ Public Class FrmMainTests
     <InlineData("2", "", "新規発行の場合は、投票数を入力してください。")>
     <InlineData("2", "0", "新規発行票数を入力してください。")>
     <InlineData("2", "1x", "新規発行票数を入力してください。")>
-    Public Sub P2_NewTicket_Refused(flag As String, count As String, warning As String)
+    Public Sub NewTicket_Refused(flag As String, count As String, warning As String)
         SetSystem("投票制御フラグ", flag)
         Open()
         Dim before = MaxSeq()
@@ -252,7 +252,7 @@ Public Class FrmMainTests
     <InlineData("station", "投票券番号 {1}-{0} はデータベースに存在しません。")>
     <InlineData("cancelled", "投票券番号 {0} は発券取消済みです。")>
     <InlineData("voted", "投票券番号 {0}は{2}に投票済みです。")>
-    Public Sub P3_P4_TicketNumber_Refused(fault As String, warning As String)
+    Public Sub TicketNumber_Refused(fault As String, warning As String)
         Open()
         Dim seq = (MaxSeq() + 1).ToString("d7")
         Dim station = MyProperty.システムＭ.投票所コード
