@@ -39,20 +39,20 @@ Public Class Complete
             Session("_候補者ID") = Nothing
             PnlNextImage.Visible = False
             ' The "3" in the message must match the 3000 ms redirect delay.
-            LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.Complete.投票終了, "3")
+            LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.Complete.投票終了, MyConstant.自動画面遷移時間秒)
             If MyProperty.システムＭ.Isインターネット投票型 Then
                 PnlProgress.Visible = False
             Else
                 PnlCloseMessage.Visible = False
-                body1.Attributes("onload") = "setTimeout('location.replace(""Default.aspx"");', 3000);"
+                body1.Attributes("onload") = "setTimeout('location.replace(""Default.aspx"");', " & MyConstant.自動画面遷移時間ミリ秒 & ");"
             End If
         Else
             ' Only the candidate is reset; the voter ID stays for the election list.
             Session("_候補者ID") = Nothing
             PnlThanksImage.Visible = False
             PnlCloseMessage.Visible = False
-            LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.Complete.投票継続, "3")
-            body1.Attributes("onload") = "setTimeout('location.replace(""SenkyoList.aspx"");', 3000);"
+            LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.Complete.投票継続, MyConstant.自動画面遷移時間秒)
+            body1.Attributes("onload") = "setTimeout('location.replace(""SenkyoList.aspx"");', " & MyConstant.自動画面遷移時間ミリ秒 & ");"
         End If
 
     End Sub

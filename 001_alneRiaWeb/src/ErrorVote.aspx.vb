@@ -48,9 +48,9 @@ Public Class ErrorVote
                     ' Keys other than 1 or 2 leave the heading empty, so only the stored text
                     ' shows.
                     Select Case ErrInfo.Key
-                        Case 1
+                        Case MyEnum.投票エラー.DB登録
                             dtl = "投票情報の登録に失敗しました。"
-                        Case 2
+                        Case MyEnum.投票エラー.ファイル出力
                             dtl = "投票ファイルの出力に失敗しました。"
                     End Select
                     If ErrInfo.Value.Length > 0 Then dtl &= vbCrLf & ErrInfo.Value

@@ -84,7 +84,7 @@ Public Class MyExcel
                 .Pos(pos選挙名称.Width, pos選挙名称.Height).Str = rEN.選挙名称
                 Dim num As String = ""
                 Select Case order
-                    Case 2
+                    Case MyEnum.出力順.届出順
                         num = "届出番号"
                     Case Else
                         num = "順位"
@@ -99,7 +99,7 @@ Public Class MyExcel
                 ' order 2 lists candidates by candidate ID and shows that ID in the number column.
                 ' Any other value ranks by votes descending, with candidate ID as the tie-breaker,
                 ' and shows the rank.
-                If order = 2 Then
+                If order = MyEnum.出力順.届出順 Then
 
                     rowDs = From r In ds.集計結果報告書T Where r.選挙ID = loc選挙ID And r.候補者名称 <> "白票" Order By r.候補者ID
                 Else
@@ -118,7 +118,7 @@ Public Class MyExcel
 
                     .Pos(pos届出番号.Width, pos届出番号.Height, pos投票数.Width, pos投票数.Height).Copy()
                     .Pos(pos届出番号.Width, rowIdx2).Paste()
-                    If order = 2 Then
+                    If order = MyEnum.出力順.届出順 Then
                         .Pos(pos届出番号.Width, rowIdx2).Str = rHS.候補者ID
 
                     Else

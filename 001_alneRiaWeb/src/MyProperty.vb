@@ -21,9 +21,9 @@ Public Class MyProperty
         End Set
     End Property
     ''' <summary>
-    ''' 40 is MyEnum.システムコード.WEB投票, and the menu passes it to the logger as text.
+    ''' The menu passes it to the logger as text.
     ''' </summary>
-    Public Shared Property SysCode As Integer = 40
+    Public Shared Property SysCode As Integer = MyEnum.システムコード.WEB投票
     Public Shared Property mUserID As String
         Get
             Return CStr(HttpContext.Current.Items("mUserID"))

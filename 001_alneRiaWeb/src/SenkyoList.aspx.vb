@@ -48,7 +48,7 @@ Public Class SenkyoList
             For Each row In ds.選挙M
                 If MyUtility.Is投票済み(row.選挙ID.TrimEnd, Session("_投票者ID")) Then
                     ' 投票済み
-                    If ds.選挙M.Rows.Count <= 5 Then ' 選挙数5以下のときのみ投票済みの選挙も表示
+                    If ds.選挙M.Rows.Count <= MyConstant.MAX選挙ボタン数 Then ' 選挙数5以下のときのみ投票済みの選挙も表示
                         list.Append("<li class=""voted""><a class=""btn disabled"">" & row.選挙名称 & "</a></li>")
                     End If
 
@@ -79,8 +79,8 @@ Public Class SenkyoList
                 End If
             Else
                 '全ての作業が終わっていれば、3秒後に初期画面へ遷移する設定を行う。
-                LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.SenkyoList.投票済み, "3")
-                body1.Attributes.Item("onload") = "setTimeout('location.replace(""Default.aspx"");', 3000);"
+                LblMessage.Text = String.Format(MyProperty.システムＭ.メッセージ.SenkyoList.投票済み, MyConstant.自動画面遷移時間秒)
+                body1.Attributes.Item("onload") = "setTimeout('location.replace(""Default.aspx"");', " & MyConstant.自動画面遷移時間ミリ秒 & ");"
             End If
 
             If Not MyProperty.システムＭ.Isインターネット投票型 Then
@@ -98,13 +98,13 @@ Public Class SenkyoList
     ''' </summary>
     Private Function GetNextURI(ByVal pattern As String) As String
         Select Case pattern
-            Case 1, 4
+            Case MyEnum.一覧表示パターン.標準型, MyEnum.一覧表示パターン.ポスケ型
                 Return "KohoList.aspx"
-            Case 2
+            Case MyEnum.一覧表示パターン.政党検索
                 Return "SeitoList.aspx"
-            Case 3
+            Case MyEnum.一覧表示パターン.名前検索
                 Return "Keypad.aspx"
-            Case 5
+            Case MyEnum.一覧表示パターン.ルーペ型
                 Return "KohoListLoupe.aspx"
             Case Else
                 Return "KohoList.aspx"

@@ -10,10 +10,10 @@ Public Class Voted
     Inherits System.Web.UI.Page
 #Region "Member"
     ''' <summary>一覧表示パターン</summary>
-    Private _一覧表示パターン As Integer = 1
+    Private _一覧表示パターン As Integer = MyEnum.一覧表示パターン.標準型
 
     ''' <summary>単票表示パターン</summary>
-    Private _単票表示パターン As Integer = 1
+    Private _単票表示パターン As Integer = MyEnum.単票表示パターン.写真型
 
     Private logger As Logger = Nothing 'ログオブジェクト
     Private logProcessForm As String = "" '操作ログ出力用画面名
@@ -69,8 +69,8 @@ Public Class Voted
 
             ' "blank" in Session("_候補者ID") marks a blank ballot. That ballot has no candidate row,
             ' so it gets the large layout instead of the poster layout.
-            If _単票表示パターン = 1 Then
-                If _一覧表示パターン = 4 Then
+            If _単票表示パターン = MyEnum.単票表示パターン.写真型 Then
+                If _一覧表示パターン = MyEnum.一覧表示パターン.ポスケ型 Then
                     '単票パターン１／一覧パターン４
                     If Session("_候補者ID") = "blank" Then
                         person.Attributes("class") = "person-large"
@@ -98,7 +98,7 @@ Public Class Voted
             Else
                 If ds.候補者M.Rows.Count > 0 Then
                     With CType(ds.候補者M.Rows(0), DataSet1.候補者MRow)
-                        If _単票表示パターン = 1 Then
+                        If _単票表示パターン = MyEnum.単票表示パターン.写真型 Then
 
                             ' Kazu becomes true only when an image tag is written. It then decides
                             ' which span helper opens the name.
@@ -110,7 +110,7 @@ Public Class Voted
 
                         ' With single pattern 1 and list pattern 4, the name and party are not
                         ' written, so only the picture identifies the candidate.
-                        If (_一覧表示パターン <> 4) Or (_単票表示パターン = 2) Then
+                        If (_一覧表示パターン <> MyEnum.一覧表示パターン.ポスケ型) Or (_単票表示パターン = MyEnum.単票表示パターン.投票用紙型) Then
 
                             Dim strSen As New StringBuilder
                             If Kazu Then
@@ -144,7 +144,7 @@ Public Class Voted
             End If
 
             ' location.replace swaps out the history entry, so Back does not return to this page.
-            body1.Attributes("onload") = "setTimeout('location.replace(""Default.aspx"");', 3000);"
+            body1.Attributes("onload") = "setTimeout('location.replace(""Default.aspx"");', " & MyConstant.自動画面遷移時間ミリ秒 & ");"
 
         End If
     End Sub
@@ -167,7 +167,7 @@ Public Class Voted
         ' Returns only an opening span; the caller appends the name and closes it. With pattern 1
         ' and no image, the entry number comes first: No "3" gives "3." in an entryNo span.
         Select Case _単票表示パターン
-            Case 1
+            Case MyEnum.単票表示パターン.写真型
                 If imgFlg Then
                     Return "<span class=""x-small"" style=""left: 25px;"">"
                 Else

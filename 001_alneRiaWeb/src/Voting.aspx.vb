@@ -48,7 +48,7 @@ Public Class Voting
                 blnOK = False
                 ' Each later step runs only while blnOK is set, so the first failure keeps its
                 ' code and message.
-                intError = 3
+                intError = MyEnum.投票エラー.タイムアウト
                 strError = "セッションタイムアウト、もしくは認証エラーが発生しました。最初の画面からやり直してください。"
             End If
 
@@ -62,7 +62,7 @@ Public Class Voting
 
                 If MyUtility.Is投票済み(CStr(Session("_選挙ID")), CStr(Session("_投票者ID"))) Then
                     blnOK = False
-                    intError = 1
+                    intError = MyEnum.投票エラー.DB登録
                     strError = String.Format("投票済みの選挙に２重投票しようとしました。選挙ID：{0}、投票者ID：{1}", Session("_選挙ID"), Session("_投票者ID"))
                 End If
 
@@ -89,7 +89,7 @@ Public Class Voting
 
                 If intRecCnt <= 0 Then
                     blnOK = False
-                    intError = 1
+                    intError = MyEnum.投票エラー.DB登録
                     strError = strFuncNo
                 End If
             End If
@@ -126,12 +126,12 @@ Public Class Voting
                     End Using
 
                     blnOK = False
-                    intError = 2
+                    intError = MyEnum.投票エラー.ファイル出力
                 End If
             End If
 
             If blnOK Then
-                body1.Attributes("onload") = "setTimeout('location.replace(""Voted.aspx"");', 3000);"
+                body1.Attributes("onload") = "setTimeout('location.replace(""Voted.aspx"");', " & MyConstant.自動画面遷移時間ミリ秒 & ");"
 
             Else
                 'エラーページに遷移

@@ -24,7 +24,7 @@ Public Partial Class Login
     Private Sub Login_Init(sender As Object, e As System.EventArgs) Handles Me.Init
 
         '選挙コード設定(仮)
-        MyProperty.SysCode = 43
+        MyProperty.SysCode = MyEnum.システムコード.WEB管理
 
         ' The logger is kept in MyProperty for the current request. It is created only when the
         ' request has none yet.

@@ -10,7 +10,7 @@ Public Class Login3
 
         ' Report pages log with MyProperty.SysCode but never set it, so they depend on this page
         ' having run first.
-        MyProperty.SysCode = 42
+        MyProperty.SysCode = MyEnum.システムコード.WEB開票
         If MyProperty.MyLogger Is Nothing Then MyProperty.MyLogger = My.Application.Logger
         logger = MyProperty.MyLogger
         logger.SetCode(MyProperty.SysCode.ToString())

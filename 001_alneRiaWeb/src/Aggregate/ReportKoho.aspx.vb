@@ -70,15 +70,15 @@ Public Class ReportKoho
 
         Dim excelPath As String = MyProperty.TEMPフォルダパス & CON_EXCEL_NAME & DateTime.Now.ToString("yyyyMMddHHmmss") & ".xls.bak"
         Dim templeatexcelPath As String = MyProperty.EXCELテンプレートフォルダパス & "集計結果報告書.xls"
-        Dim jikanKbn As Integer = 0
+        Dim order As Integer = 0
         If Chk_O1.Checked = True Then
-            jikanKbn = 1
+            order = MyEnum.出力順.得票順
         ElseIf Chk_O2.Checked = True Then
-            jikanKbn = 2
+            order = MyEnum.出力順.届出順
         End If
 
         Using myExcel As New MyExcel
-            myExcel.Output集計結果報告書(excelPath, templeatexcelPath, ds, ChkAll.Checked, jikanKbn)
+            myExcel.Output集計結果報告書(excelPath, templeatexcelPath, ds, ChkAll.Checked, order)
         End Using
 
         Dim excelDLName As String = MyProperty.システムＭ.選挙コード
