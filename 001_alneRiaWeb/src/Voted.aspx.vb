@@ -97,7 +97,7 @@ Public Class Voted
                 LtlKohoImg.Text = "<img src=""img/blank.png"" alt=""白票"">"
             Else
                 If ds.候補者M.Rows.Count > 0 Then
-                    With CType(ds.候補者M.Rows(0), DataSet1.候補者MRow)
+                    With ds.候補者M(0)
                         If _単票表示パターン = MyEnum.単票表示パターン.写真型 Then
 
                             ' Kazu becomes true only when an image tag is written. It then decides

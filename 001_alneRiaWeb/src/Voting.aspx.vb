@@ -72,8 +72,6 @@ Public Class Voting
             Dim intVotedMethod As Integer = 0
 
             '候補者投票処理
-            Dim strFuncNo As String = ""
-            Dim strKohosyaID As String = ""
             Dim intRecCnt As Integer = 0
 
             If blnOK Then
@@ -90,7 +88,7 @@ Public Class Voting
                 If intRecCnt <= 0 Then
                     blnOK = False
                     intError = MyEnum.投票エラー.DB登録
-                    strError = strFuncNo
+                    strError = ""
                 End If
             End If
 

@@ -80,8 +80,6 @@ Public Class CheckTohyoZero : Inherits Page
 
         ' ----- 初期条件設定 -----
         Dim sum As Integer = 0
-        ' cou only ever takes the value of sum, so it equals the file count.
-        Dim cou As Integer = 0
 
         ' ----- ファイルチェック（Web処理済みファイル(txt)） -----
         Dim dicT As New System.IO.DirectoryInfo(path1)
@@ -152,9 +150,6 @@ Public Class CheckTohyoZero : Inherits Page
 
         End If
 
-        ' ----- ファイル件数を取得 -----
-        cou += sum
-
         ' ----- データベースチェック -----
         Dim dbCount As Integer = 0
 
@@ -167,7 +162,7 @@ Public Class CheckTohyoZero : Inherits Page
         dbCount = ds.投票T.Rows.Count
 
         ' ----- データ件数検査 -----
-        If cou + dbCount = 0 Then
+        If sum + dbCount = 0 Then
 
             ' ----- データが０件（投票データがない場合）⇒ オールOK -----
             LblMessage.Text = "投票データはありません。投票を開始します。"

@@ -40,9 +40,7 @@ Public Class Menu
                     ' The settings page selects its first option when the flag is "0".
                     Const NEW_COL_INIT_VAL As Integer = 0
 
-                    Dim ret As Integer = 0
-
-                    ret = db.InsertシステムM(NEW_COL_INIT_VAL)
+                    db.InsertシステムM(NEW_COL_INIT_VAL)
                 End If
             End Using
 

@@ -52,7 +52,7 @@ Public Class UpdateStatus2
         Using db As MyDataBase = New MyDataBase
 
             ' Stored as the text "0" or "1", the same form Page_Load compares against.
-            db.UpdateシステムM暗号化制御フラグ(CStr(CInt(flag)))
+            db.UpdateシステムM暗号化制御フラグ(CStr(flag))
 
         End Using
 

@@ -133,8 +133,6 @@ Public Class ReportKoho
     End Sub
 
     Private Function GetFileCount() As Integer
-        Dim index As Boolean = False
-        Dim senkyo As String = Nothing
         Dim fileNames As New List(Of String)
         Dim ds As New DataSet1
         Using db As New MyDataBase
