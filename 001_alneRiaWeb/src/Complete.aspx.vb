@@ -63,13 +63,13 @@ Public Class Complete
     ''' </summary>
     Private Function Is全投票終了() As Boolean
         Dim dtSet As New DataSet1
-        Using dtCnt As New MyDataBase
-            dtCnt.Fill選挙M(dtSet)
+        Using db As New MyDataBase
+            db.Fill選挙M(dtSet)
         End Using
 
         For Each row As DataSet1.選挙MRow In dtSet.選挙M
-            Using dtCnt As New MyDataBase
-                dtCnt.Fill投票TBy選挙ID投票券番号(dtSet, row.選挙ID.TrimEnd, CStr(Session("_投票者ID")))
+            Using db As New MyDataBase
+                db.Fill投票TBy選挙ID投票券番号(dtSet, row.選挙ID.TrimEnd, CStr(Session("_投票者ID")))
             End Using
             If dtSet.投票T.Rows.Count = 0 Then
                 Return False

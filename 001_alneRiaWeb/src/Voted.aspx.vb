@@ -35,8 +35,8 @@ Public Class Voted
     ''' ページロード
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim Keysum As String = ""
-        Dim Kazu As Boolean = False
+        Dim kohoMei As String = ""
+        Dim imgWritten As Boolean = False
 
         If IsPostBack Then
         Else
@@ -100,11 +100,11 @@ Public Class Voted
                     With ds.候補者M(0)
                         If _単票表示パターン = MyEnum.単票表示パターン.写真型 Then
 
-                            ' Kazu becomes true only when an image tag is written. It then decides
+                            ' imgWritten becomes true only when an image tag is written. It then decides
                             ' which span helper opens the name.
                             If Not String.IsNullOrEmpty(.画像ファイル名.TrimEnd()) Then
                                 LtlKohoImg.Text = "<img src=""img/koho/" & .画像ファイル名.TrimEnd() & """ alt=""" & .候補者名称 & """>"
-                                Kazu = True
+                                imgWritten = True
                             End If
                         End If
 
@@ -113,24 +113,24 @@ Public Class Voted
                         If (_一覧表示パターン <> MyEnum.一覧表示パターン.ポスケ型) Or (_単票表示パターン = MyEnum.単票表示パターン.投票用紙型) Then
 
                             Dim strSen As New StringBuilder
-                            If Kazu Then
+                            If imgWritten Then
                                 strSen.Append(GetSpanTag(.候補者名称.TrimEnd(), .政党ID.TrimEnd()))
                             Else
-                                strSen.Append(GetSpanTag2(.候補者名称.TrimEnd(), .政党ID.TrimEnd(), Kazu, .表示順.ToString))
+                                strSen.Append(GetSpanTag2(.候補者名称.TrimEnd(), .政党ID.TrimEnd(), imgWritten, .表示順.ToString))
                             End If
                             ' Full-width spaces become half-width. "↓" marks an explicit line
                             ' break. Otherwise a name longer than 12 characters breaks after the
                             ' 12th, so a 15-character name shows as 12 characters, a break, then
                             ' 3.
-                            Keysum = .候補者名称.Replace("　", " ")
+                            kohoMei = .候補者名称.Replace("　", " ")
 
-                            If Keysum.IndexOf("↓") >= 0 Then
-                                Keysum = Keysum.Replace("↓", "<br/>")
-                            ElseIf Keysum.Length > 12 Then
-                                Keysum = Keysum.Substring(0, 12) + "<br/>" + Keysum.Substring(12)
+                            If kohoMei.IndexOf("↓") >= 0 Then
+                                kohoMei = kohoMei.Replace("↓", "<br/>")
+                            ElseIf kohoMei.Length > 12 Then
+                                kohoMei = kohoMei.Substring(0, 12) + "<br/>" + kohoMei.Substring(12)
                             End If
                             ' Closes the span opened by GetSpanTag or GetSpanTag2.
-                            strSen.Append(Keysum & "</span>")
+                            strSen.Append(kohoMei & "</span>")
 
                             LtlKohoMei.Text = strSen.ToString
 

@@ -17,20 +17,20 @@ Public Class MaintenanceVotePlace
         db.Fill投票所M全件(ds)
         End Using
         Dim fileName As String = String.Format("{0}{1}{2}.xls.bak", TEMPフォルダパス, CON_EXCEL_NAME, Date.Now.ToString("yyyyMMddHHmmss"))
-        Dim templeteFile As String = EXCELテンプレートフォルダパス & "投票所Ｍ.xls"
+        Dim templateFile As String = EXCELテンプレートフォルダパス & "投票所Ｍ.xls"
         Using excel As New MyExcel()
-            excel.Output投票所M(fileName, templeteFile, ds)
+            excel.Output投票所M(fileName, templateFile, ds)
         End Using
         DownloadExcel(fileName)
     End Sub
 
     Private Sub DownloadExcel(ByVal filePath As String)
         Response.Clear()
-        Dim encodedExcelFileName As String
-        encodedExcelFileName = システムＭ.選挙コード & "ALL" & CON_EXCEL_NAME & Date.Now.ToString("yyyyMMddHHmm") & ".xls"
+        Dim downloadFileName As String
+        downloadFileName = システムＭ.選挙コード & "ALL" & CON_EXCEL_NAME & Date.Now.ToString("yyyyMMddHHmm") & ".xls"
         ' filename* carries the UTF-8 percent-encoded name so the Japanese file name survives the
         ' header.
-        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(encodedExcelFileName))
+        Response.AppendHeader("Content-Disposition", "Attachment; filename*=utf-8''" & Uri.EscapeDataString(downloadFileName))
         Response.ContentType = "application/msexcel"
         Response.WriteFile(filePath)
         ' Ends the request so no page markup is appended after the workbook bytes.

@@ -63,8 +63,8 @@ Public Class ReportDaily
         logger.Log("操作", logProcessForm + "　[ダウンロード]ボタンクリック", "", "")
 
         Dim ds As New DataSet1
-        Using cls As New MyDataBase
-            cls.Fill選挙M(ds)
+        Using db As New MyDataBase
+            db.Fill選挙M(ds)
         End Using
 
         Dim fileCount As Integer = 0
@@ -76,15 +76,15 @@ Public Class ReportDaily
             ' one.
             fileCount = 0
 
-            Using cls As New MyFile
+            Using file As New MyFile
                 '一旦集計は行っている前提
-                cls.Fill日時投票数(tbl選挙MRow.選挙ID.TrimEnd, ds, False, ChkAll.Checked, fileCount, CsvFileName)
+                file.Fill日時投票数(tbl選挙MRow.選挙ID.TrimEnd, ds, False, ChkAll.Checked, fileCount, CsvFileName)
             End Using
 
             If fileCount > 0 Then
-                Using cls As New MyFile
+                Using file As New MyFile
                     'リスト格納
-                    cls.Add集計済ファイル(CsvFileName, fileCount)
+                    file.Add集計済ファイル(CsvFileName, fileCount)
                 End Using
             End If
 
@@ -93,10 +93,10 @@ Public Class ReportDaily
         Dim mBakupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim mExcelTemplateFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "集計結果報告書(日計).xls"
 
-        Using cls As New MyExcel
+        Using excel As New MyExcel
             ' False selects the daily form of both the file read and this output; the hourly page
             ' passes True to the same methods.
-            cls.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, False, ChkAll.Checked)
+            excel.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, False, ChkAll.Checked)
         End Using
 
         DownloadExcel(mBakupFilePath)

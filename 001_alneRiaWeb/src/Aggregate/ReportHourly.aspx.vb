@@ -63,8 +63,8 @@ Public Class ReportHourly
         logger.Log("操作", logProcessForm + "　[ダウンロード]ボタンクリック", "", "")
 
         Dim ds As New DataSet1
-        Using cls As New MyDataBase
-            cls.Fill選挙M(ds)
+        Using db As New MyDataBase
+            db.Fill選挙M(ds)
         End Using
 
         Dim fileCount As Integer = 0
@@ -74,16 +74,16 @@ Public Class ReportHourly
             ' Cleared for each election so one row's file count cannot carry into the next.
             fileCount = 0
 
-            Using cls As New MyFile
+            Using file As New MyFile
                 '一旦集計は行っている前提
                 '23:59のデータ必要なし
-                cls.Fill日時投票数(tbl選挙MRow.選挙ID.TrimEnd, ds, True, ChkAll.Checked, fileCount, CsvFileName)
+                file.Fill日時投票数(tbl選挙MRow.選挙ID.TrimEnd, ds, True, ChkAll.Checked, fileCount, CsvFileName)
             End Using
 
             If fileCount > 0 Then
-                Using cls As New MyFile
+                Using file As New MyFile
                     'リスト格納
-                    cls.Add集計済ファイル(CsvFileName, fileCount)
+                    file.Add集計済ファイル(CsvFileName, fileCount)
                 End Using
             End If
 
@@ -92,10 +92,10 @@ Public Class ReportHourly
         Dim mBakupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim mExcelTemplateFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "集計結果報告書(時間計).xls"
 
-        Using cls As New MyExcel
+        Using excel As New MyExcel
             ' This shares the daily output method; True is the hourly setting, matching the flag
             ' passed to Fill日時投票数.
-            cls.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, True, ChkAll.Checked)
+            excel.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, True, ChkAll.Checked)
         End Using
 
 

@@ -51,8 +51,8 @@ Public Class ReportKoho
         '集計済があればダイアログを表示
         Dim pretabulationFolderPath As String
         pretabulationFolderPath = MyProperty.システムＭ.集計済フォルダパス & MyProperty.システムＭ.選挙コード
-        Dim kenncheFileCount As Integer = IO.Directory.GetFiles(pretabulationFolderPath, "*.txt", IO.SearchOption.AllDirectories).Length
-        If kenncheFileCount > 0 Then BtnDownload.Attributes.Add("onclick", "return confirm('一度集計していますが再集計しますか？');")
+        Dim fileCount As Integer = IO.Directory.GetFiles(pretabulationFolderPath, "*.txt", IO.SearchOption.AllDirectories).Length
+        If fileCount > 0 Then BtnDownload.Attributes.Add("onclick", "return confirm('一度集計していますが再集計しますか？');")
 
     End Sub
 
@@ -69,7 +69,7 @@ Public Class ReportKoho
         Next
 
         Dim excelPath As String = MyProperty.TEMPフォルダパス & CON_EXCEL_NAME & DateTime.Now.ToString("yyyyMMddHHmmss") & ".xls.bak"
-        Dim templeatexcelPath As String = MyProperty.EXCELテンプレートフォルダパス & "集計結果報告書.xls"
+        Dim templateExcelPath As String = MyProperty.EXCELテンプレートフォルダパス & "集計結果報告書.xls"
         Dim order As Integer = 0
         If Chk_O1.Checked = True Then
             order = MyEnum.出力順.得票順
@@ -78,7 +78,7 @@ Public Class ReportKoho
         End If
 
         Using myExcel As New MyExcel
-            myExcel.Output集計結果報告書(excelPath, templeatexcelPath, ds, ChkAll.Checked, order)
+            myExcel.Output集計結果報告書(excelPath, templateExcelPath, ds, ChkAll.Checked, order)
         End Using
 
         Dim excelDLName As String = MyProperty.システムＭ.選挙コード
@@ -139,9 +139,9 @@ Public Class ReportKoho
             db.Fill選挙M(ds)
         End Using
 
-        For Each myS As DataSet1.選挙MRow In ds.選挙M
+        For Each rowSenkyo As DataSet1.選挙MRow In ds.選挙M
             Using myfile As New MyFile
-                myfile.GetAllFiles(myS.選挙ID.TrimEnd(), ChkAll.Checked, fileNames)
+                myfile.GetAllFiles(rowSenkyo.選挙ID.TrimEnd(), ChkAll.Checked, fileNames)
             End Using
         Next
 
