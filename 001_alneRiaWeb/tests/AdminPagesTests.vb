@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports NPOI.HSSF.UserModel
 
 ''' <summary>
-''' 管理画面（A1-A9）を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。
+''' 管理画面を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。
 ''' 試験の間は正・副・バックアップの選挙コードのフォルダを脇に寄せ、終わると全テーブルとフォルダを元に戻す。
 ''' </summary>
 Public Class AdminPagesTests
@@ -110,7 +110,7 @@ Public Class AdminPagesTests
         ("MaintenanceKoho", "候補者M", "候補者Ｍ"), ("MaintenanceKaiin", "会員M", "会員Ｍ"), ("MaintenanceVotePlace", "投票所M", "投票所Ｍ")}
 
     <Fact>
-    Public Sub A1_A2_PageWithoutLoginGoesToLogin_MenuAddsEncryptionFlag_LinksOpenPages_LogoutSignsOut()
+    Public Sub PageWithoutLoginGoesToLogin_MenuAddsEncryptionFlag_LinksOpenPages_LogoutSignsOut()
         Exec("DELETE FROM システムM WHERE 項目名 = '暗号化制御フラグ'")
         Dim c As New SiteClient()
         c.Open("Admin/Cleanup.aspx")
@@ -138,7 +138,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A1_WrongIdOrPasswordIsRefused()
+    Public Sub WrongIdOrPasswordIsRefused()
         Dim c As New SiteClient()
         c.Open("Admin/Login.aspx")
         For Each p In {(Sys("管理者ID"), "wrong"), ("wrong", Sys("管理者パスワード"))}
@@ -150,7 +150,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A3_EachMasterDownloadsFromItsTemplate_EditedFileUploadedReplacesTheTable()
+    Public Sub EachMasterDownloadsFromItsTemplate_EditedFileUploadedReplacesTheTable()
         Dim c = Admin()
         For Each m In MasterPages
             c.Open("Admin/" & m.Page & ".aspx")
@@ -185,7 +185,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A3_UploadWithoutFileOrWithAFileThatIsNoWorkbook_ShowsItsMessage_TableUnchanged()
+    Public Sub UploadWithoutFileOrWithAFileThatIsNoWorkbook_ShowsItsMessage_TableUnchanged()
         Dim c = Admin()
         For Each m In MasterPages
             c.Open("Admin/" & m.Page & ".aspx")
@@ -198,7 +198,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A4_TicketAndVoteTablesDownloadAsWorkbooks()
+    Public Sub TicketAndVoteTablesDownloadAsWorkbooks()
         Exec("DELETE FROM 投票券T")
         Exec("DELETE FROM 投票T")
         AddTicket("0000001")
@@ -216,7 +216,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A5_ZeroCheckEnablesStartOnlyWithoutVoteFilesOrRows()
+    Public Sub ZeroCheckEnablesStartOnlyWithoutVoteFilesOrRows()
         Exec("DELETE FROM 投票T")
         PutFile("原本ファイル.txt")
         Dim c = Admin()
@@ -228,7 +228,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A5_ZeroCheckWithAVoteRowOrAVoteFile_KeepsStartDisabled()
+    Public Sub ZeroCheckWithAVoteRowOrAVoteFile_KeepsStartDisabled()
         Exec("DELETE FROM 投票T")
         Dim c = Admin()
         For Each present In New Action() {Sub() AddVote("0000001", Master("選挙ID")), Sub() PutFile("vote.txt")}
@@ -242,7 +242,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A6_WipesAskForThePassword_ThenEmptyVoteDataOrAllData()
+    Public Sub WipesAskForThePassword_ThenEmptyVoteDataOrAllData()
         Dim c = Admin()
         c.Open("Admin/Cleanup.aspx")
         For Each b In {("BtnClear1", "TxtPass1", "投票データ初期化"), ("BtnClear2", "TxtPass2", "全データ初期化")}
@@ -272,7 +272,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A7_TicketsWithoutVotesAreListed_OrNoneIsTold()
+    Public Sub TicketsWithoutVotesAreListed_OrNoneIsTold()
         Exec("DELETE FROM 投票券T")
         Exec("DELETE FROM 投票T")
         AddTicket("0000001")
@@ -290,7 +290,7 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub A8_A9_FlagPagesShowTheStoredFlagAndStoreTheChosenOne()
+    Public Sub FlagPagesShowTheStoredFlagAndStoreTheChosenOne()
         For Each p In {("UpdateStatus", "投票制御フラグ", "Rdo3", "3"), ("UpdateStatus2", "暗号化制御フラグ", "Rdo2", "1")}
             Dim c = Admin()
             c.Open("Admin/" & p.Item1 & ".aspx")

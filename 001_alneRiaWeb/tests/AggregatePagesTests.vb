@@ -1,7 +1,7 @@
 Imports NPOI.HSSF.UserModel
 
 ''' <summary>
-''' 開票画面（G1-G5）を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。投票は投票者の画面から行う。
+''' 開票画面を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。投票は投票者の画面から行う。
 ''' 試験の間は正・副・バックアップの選挙コードのフォルダと集計済フォルダを脇に寄せ（集計済フォルダは空で作る）、
 ''' 終わると試験の会員・投票Ｔ・ファイルを消し、フォルダとシステムＭ・選挙Ｍ・会員Ｍを元に戻す。
 ''' </summary>
@@ -106,7 +106,7 @@ Public Class AggregatePagesTests
     End Function
 
     <Fact>
-    Public Sub G1_PagesWithoutLoginGoToLogin_WrongPasswordRefused_RightOneOpensMenu()
+    Public Sub PagesWithoutLoginGoToLogin_WrongPasswordRefused_RightOneOpensMenu()
         Dim c As New SiteClient()
         For Each page In {"Menu.aspx", "ReportKoho.aspx", "ReportDaily.aspx", "ReportHourly.aspx"}
             c.Open("Aggregate/" & page)
@@ -120,7 +120,7 @@ Public Class AggregatePagesTests
     End Sub
 
     <Fact>
-    Public Sub G2_MenuOpensReportsOnlyWithTheDatesOriginalFile_LogoutReturnsToLogin()
+    Public Sub MenuOpensReportsOnlyWithTheDatesOriginalFile_LogoutReturnsToLogin()
         Dim c = Counter()
         c.Submit("__EVENTTARGET", "btnRep1")
         Assert.EndsWith("/Aggregate/Menu.aspx", c.Url)
@@ -165,7 +165,7 @@ Public Class AggregatePagesTests
     End Sub
 
     <Fact>
-    Public Sub G3_TallyByCandidate_RankedWithTiesOrInFilingOrder_OneSheetPerElection_RecordedAndAskedAgain()
+    Public Sub TallyByCandidate_RankedWithTiesOrInFilingOrder_OneSheetPerElection_RecordedAndAskedAgain()
         Using db As New MyDataBase
             Dim ds As New DataSet1
             db.Fill選挙M全件(ds)
@@ -221,14 +221,14 @@ Public Class AggregatePagesTests
     End Function
 
     <Fact>
-    Public Sub G4_DailyTally_VotesPerDayWithTotal()
+    Public Sub DailyTally_VotesPerDayWithTotal()
         Dim t = TwoVotesOnTwoDays()
         Dim rows = Report("ReportDaily.aspx")(saved.選挙M(0).選挙名称)
         Assert.Equal({"2020/01/02|1", t.Substring(0, 10) & "|1", "合計|2"}, rows.Skip(7))
     End Sub
 
     <Fact>
-    Public Sub G5_HourlyTally_VotesPerHourWithTotal()
+    Public Sub HourlyTally_VotesPerHourWithTotal()
         Dim t = TwoVotesOnTwoDays()
         Dim hh = t.Substring(11, 2)
         Dim rows = Report("ReportHourly.aspx")(saved.選挙M(0).選挙名称)

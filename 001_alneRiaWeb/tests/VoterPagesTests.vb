@@ -2,7 +2,7 @@ Imports System.Configuration
 Imports System.Data.SqlClient
 
 ''' <summary>
-''' 投票者の画面（W1-W11）を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。
+''' 投票者の画面を、配信中のサイト（scripts/start-web.sh）に対して HTTP で確かめる。
 ''' 試験用の会員と投票券を足し、終わるとそれらと投票Ｔ・投票ファイル・システムＭ・選挙Ｍを元に戻す。
 ''' </summary>
 Public Class VoterPagesTests
@@ -73,7 +73,7 @@ Public Class VoterPagesTests
     End Function
 
     <Fact>
-    Public Sub W1_StartPage_InternetTypeStartsLogin2_OnSiteTypeMovesToLogin1()
+    Public Sub StartPage_InternetTypeStartsLogin2_OnSiteTypeMovesToLogin1()
         Dim c As New SiteClient()
         c.Open("Default.aspx")
         Assert.Contains(Sys("メッセージ.Default.インターネット型"), c.Html)
@@ -89,7 +89,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W2_TicketBarcode_OpensThePageOfTheListPattern_WrongTicketShowsMessage()
+    Public Sub TicketBarcode_OpensThePageOfTheListPattern_WrongTicketShowsMessage()
         SetSys("インターネット投票型フラグ", "0")
         For Each p In {(1, "KohoList.aspx"), (2, "SeitoList.aspx"), (3, "Keypad.aspx")}
             Using db As New MyDataBase
@@ -111,7 +111,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W3_MemberLogin_WrongPasswordShowsMessage_RightOneOpensElectionList()
+    Public Sub MemberLogin_WrongPasswordShowsMessage_RightOneOpensElectionList()
         Dim c As New SiteClient()
         c.Open("Login2.aspx")
         c.Submit("TxtId", Member, "TxtPassword", "wrong", "BtnLogin", "ログイン")
@@ -122,7 +122,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W4_ElectionList_LinksTheElection_AndItsButtonPostIsFollowed()
+    Public Sub ElectionList_LinksTheElection_AndItsButtonPostIsFollowed()
         Dim c = Voter()
         Dim target = "KohoList.aspx?senkyoId=" & senkyo
         Assert.Contains("<a href=""" & target & """ class=""btn"">" & saved.選挙M(0).選挙名称 & "</a>", c.Html)
@@ -132,7 +132,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W5_PartyList_LinksEachPartyWithCandidates()
+    Public Sub PartyList_LinksEachPartyWithCandidates()
         Dim c = Voter()
         c.Open("SeitoList.aspx?senkyoId=" & senkyo)
         Assert.Contains(saved.選挙M(0).選挙名称, c.Html)
@@ -142,7 +142,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W6_CandidateChoice_NarrowsByPartyAndInitial_KeypadListsInitials()
+    Public Sub CandidateChoice_NarrowsByPartyAndInitial_KeypadListsInitials()
         Dim c = Voter()
         Dim names = {"青木 一郎", "佐藤 花子", "山本 健"}
         c.Open("KohoList.aspx?senkyoId=" & senkyo & "&seitoKey=all")
@@ -163,7 +163,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W7_W8_VoteIsStoredInTableAndThreeFiles_VotedShowsCandidate_StartPageSavesOriginal()
+    Public Sub VoteIsStoredInTableAndThreeFiles_VotedShowsCandidate_StartPageSavesOriginal()
         Dim c = Voter()
         c.Submit("hdnSetData", "選挙,KohoList.aspx?senkyoId=" & senkyo, "btnClick", "送信")
         c.Open("KohoList.aspx?kohoId=002")
@@ -204,7 +204,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W11_SecondVote_GoesToErrorVoteWithDoubleVoteText_AdminPasswordShowsButtons()
+    Public Sub SecondVote_GoesToErrorVoteWithDoubleVoteText_AdminPasswordShowsButtons()
         Dim c = Voter()
         c.Open("KohoList.aspx?senkyoId=" & senkyo & "&kohoId=001")
         c.Open("KohoList.aspx?senkyoId=" & senkyo & "&kohoId=003")
@@ -220,7 +220,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W9_Complete_TellsContinueBeforeTheLastVote_AndAllVotedAfterIt()
+    Public Sub Complete_TellsContinueBeforeTheLastVote_AndAllVotedAfterIt()
         Dim c = Voter()
         c.Open("Complete.aspx")
         Assert.Contains(String.Format(Sys("メッセージ.Complete.投票継続"), "3"), c.Html)
@@ -233,7 +233,7 @@ Public Class VoterPagesTests
     End Sub
 
     <Fact>
-    Public Sub W10_PageWithoutSession_ShowsErrorPageMessage_AdminPasswordShowsButtons()
+    Public Sub PageWithoutSession_ShowsErrorPageMessage_AdminPasswordShowsButtons()
         Dim c As New SiteClient()
         c.Open("Default.aspx")
         c.Open("SenkyoList.aspx")
