@@ -86,8 +86,8 @@ Partial Public Class MaintenanceKaiin
         '帳票作成
         Dim strTempFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim strFormatFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "会員Ｍ.xls"
-        Using myExecel As New MyExcel
-            myExecel.Output会員M(strTempFilePath, strFormatFilePath, ds)
+        Using myExcel As New MyExcel
+            myExcel.Output会員M(strTempFilePath, strFormatFilePath, ds)
         End Using
 
         'Excelダウンロード実行
@@ -120,8 +120,8 @@ Partial Public Class MaintenanceKaiin
         ' Any read failure is reported as a format error and returns before the database is
         ' opened, so a bad workbook leaves the table unchanged.
         Try
-            Using myExecel As New MyExcel
-                myExecel.Read会員M(strTempFilePath, ds)
+            Using myExcel As New MyExcel
+                myExcel.Read会員M(strTempFilePath, ds)
             End Using
 
         Catch ex As Exception

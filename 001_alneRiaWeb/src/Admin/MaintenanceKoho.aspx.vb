@@ -86,8 +86,8 @@ Partial Public Class MaintenanceKoho
         '帳票作成
         Dim strTempFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim strFormatFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "候補者Ｍ.xls"
-        Using myExecel As New MyExcel
-            myExecel.Output候補者M(strTempFilePath, strFormatFilePath, ds)
+        Using myExcel As New MyExcel
+            myExcel.Output候補者M(strTempFilePath, strFormatFilePath, ds)
         End Using
 
         'Excelダウンロード実行
@@ -120,8 +120,8 @@ Partial Public Class MaintenanceKoho
         ' Any read failure is reported as a format error and returns before the database is
         ' opened, so a bad workbook leaves the table unchanged.
         Try
-            Using myExecel As New MyExcel
-                myExecel.Read候補者M(strTempFilePath, ds)
+            Using myExcel As New MyExcel
+                myExcel.Read候補者M(strTempFilePath, ds)
             End Using
 
         Catch ex As Exception

@@ -90,16 +90,16 @@ Public Class ReportDaily
 
         Next
 
-        Dim mBakupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
+        Dim mBackupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim mExcelTemplateFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "集計結果報告書(日計).xls"
 
         Using excel As New MyExcel
             ' False selects the daily form of both the file read and this output; the hourly page
             ' passes True to the same methods.
-            excel.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, False, ChkAll.Checked)
+            excel.Output集計結果報告書日計(mBackupFilePath, mExcelTemplateFilePath, ds, False, ChkAll.Checked)
         End Using
 
-        DownloadExcel(mBakupFilePath)
+        DownloadExcel(mBackupFilePath)
 
     End Sub
 

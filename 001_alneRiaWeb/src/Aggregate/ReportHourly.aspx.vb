@@ -89,17 +89,17 @@ Public Class ReportHourly
 
         Next
 
-        Dim mBakupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
+        Dim mBackupFilePath As String = MyProperty.TEMPフォルダパス + CON_EXCEL_NAME + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls.bak"
         Dim mExcelTemplateFilePath As String = MyProperty.EXCELテンプレートフォルダパス + "集計結果報告書(時間計).xls"
 
         Using excel As New MyExcel
             ' This shares the daily output method; True is the hourly setting, matching the flag
             ' passed to Fill日時投票数.
-            excel.Output集計結果報告書日計(mBakupFilePath, mExcelTemplateFilePath, ds, True, ChkAll.Checked)
+            excel.Output集計結果報告書日計(mBackupFilePath, mExcelTemplateFilePath, ds, True, ChkAll.Checked)
         End Using
 
 
-        DownloadExcel(mBakupFilePath)
+        DownloadExcel(mBackupFilePath)
 
     End Sub
 
