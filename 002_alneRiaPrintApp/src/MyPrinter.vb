@@ -13,7 +13,7 @@ Public Class MyPrinter
         Public qr As Boolean
         Public font As Font
         Public stringformat As StringFormat
-        Public lineHightRate As Single
+        Public lineHeightRate As Single
     End Structure
 
     Private bcSize As Integer = 0
@@ -177,17 +177,17 @@ Public Class MyPrinter
         Me.printData(0).contents = "ID:" & id
         Me.printData(0).stringformat = New StringFormat
         Me.printData(0).stringformat.Alignment = StringAlignment.Far
-        Me.printData(0).lineHightRate = 1.5
+        Me.printData(0).lineHeightRate = 1.5
 
 
         With Me.printData(1)
             .contents = timestamp.Year.ToString
-            .lineHightRate = 1.5
+            .lineHeightRate = 1.5
         End With
 
         With Me.printData(2)
             .contents = MyProperty.システムＭ.選挙コード名称
-            .lineHightRate = 1.5
+            .lineHeightRate = 1.5
         End With
 
         Dim val As String() = QrValue.BuildQrData(seq, vcode)
@@ -195,7 +195,7 @@ Public Class MyPrinter
         With Me.printData(3)
             .contents = val(0)
             .qr = True
-            .lineHightRate = 1.5
+            .lineHeightRate = 1.5
         End With
 
         With Me.printData(4)
@@ -205,7 +205,7 @@ Public Class MyPrinter
                 .Alignment = StringAlignment.Center,
                 .LineAlignment = StringAlignment.Near
             }
-            .lineHightRate = 2.1
+            .lineHeightRate = 2.1
         End With
 
         Dim pd As New System.Drawing.Printing.PrintDocument()
@@ -233,7 +233,7 @@ Public Class MyPrinter
                 Dim font As Font = If(data.font IsNot Nothing, data.font, Me.printFont)
                 Dim tsize As SizeF = g.MeasureString(data.contents, font, CInt(w), data.stringformat)
                 ' An unset rate of 0 uses the measured height; 1.5 adds half a row of space.
-                Dim h As Single = If(data.lineHightRate > 0, tsize.Height * data.lineHightRate, tsize.Height)
+                Dim h As Single = If(data.lineHeightRate > 0, tsize.Height * data.lineHeightRate, tsize.Height)
                 Dim rect As New RectangleF(x, y, w, h)
                 g.DrawString(data.contents, font, Brushes.Black, rect, data.stringformat)
                 y = y + rect.Height
